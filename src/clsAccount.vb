@@ -109,30 +109,30 @@ Public Class clsAccount
 		Dim wNum As Integer = FreeFile()
 		FileOpen(FileNumber:=wNum, FileName:=tempFileName, Mode:=OpenMode.Output, Access:=OpenAccess.Write)
 
-		PrintLine(FileNumber:=wNum, Output:="// Account File")
+		PrintLine(wNum, "// Account File")
 		Dim cnt As Integer
 		For cnt = 0 To accs.Length - 1
-			PrintLine(FileNumber:=wNum, Output:="[" & accs(cnt).Title & "]")
+			PrintLine(wNum, "[" & accs(cnt).Title & "]")
 			Dim i As Integer
 			For i = 0 To ParamName.Length - 1
 				' Only seven of the ten names have a Case, so TemplateFile, LogFile and
 				' LogEnabled are never written.
 				Select Case CType(i, Param)
 					Case mmap.clsAccount.Param.UserName : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).UserName)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).UserName)
 					Case mmap.clsAccount.Param.Password : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).Password)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).Password)
 					Case mmap.clsAccount.Param.MailAddress : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).MailAddress)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).MailAddress)
 					Case mmap.clsAccount.Param.POP3 : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).POP3)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).POP3)
 					Case mmap.clsAccount.Param.SMTP : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).SMTP)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).SMTP)
 
 					Case mmap.clsAccount.Param.MailDeposit : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).MailDeposit.ToString)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).MailDeposit.ToString)
 					Case mmap.clsAccount.Param.SendAfterRecive : _
-					 PrintLine(FileNumber:=wNum, Output:=ParamName(i) & "=" & accs(cnt).SendAfterRecive.ToString)
+					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).SendAfterRecive.ToString)
 
 				End Select
 			Next

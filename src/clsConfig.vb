@@ -32,7 +32,7 @@ Public Class clsConfig
 		If Not Info.Exists Then
 			Dim fNum As Integer = FreeFile()
 			FileOpen(FileNumber:=fNum, FileName:=cfgFileName, Mode:=OpenMode.Output, Access:=OpenAccess.Write)
-			PrintLine(FileNumber:=fNum, Output:="// WpOp Config File")
+			PrintLine(fNum, "// WpOp Config File")
 			FileClose(New Integer() {fNum})
 		End If
 		agm = ArgmentName
@@ -187,12 +187,12 @@ Public Class clsConfig
 		 Access:=OpenAccess.Write, Share:=OpenShare.LockWrite)
 		Dim buf As String
 		For Each buf In filBuf
-			PrintLine(FileNumber:=fNum, Output:=buf)
+			PrintLine(fNum, buf)
 		Next
 		' The section is always written at the end of the file, after the kept lines.
-		PrintLine(FileNumber:=fNum, Output:="[" & cfg.Name & "]")
+		PrintLine(fNum, "[" & cfg.Name & "]")
 		For i = 0 To cfg.Parameter.Length - 1
-			PrintLine(FileNumber:=fNum, Output:=(cfg.Parameter(i).item & " = " & cfg.Parameter(i).value))
+			PrintLine(fNum, (cfg.Parameter(i).item & " = " & cfg.Parameter(i).value))
 		Next
 		FileClose(New Integer() {fNum})
 	End Sub
@@ -227,11 +227,11 @@ Public Class clsConfig
 			' is then False.
 			If (fIndex <> -1) And (txts(i).Chars(0) = "["c) AndAlso _
 			 ((txts(i).Substring(1, fIndex - 1)).ToLower = cfgParam.ToLower) Then
-				PrintLine(FileNumber:=fNum, Output:=txts(i))
+				PrintLine(fNum, txts(i))
 				i += 1
 				While i < txts.Count
 					If txts(i).Chars(0) = "["c Then
-						PrintLine(FileNumber:=fNum, Output:=cfgItem & "=" & cfgValue)
+						PrintLine(fNum, cfgItem & "=" & cfgValue)
 						i -= 1
 						flg = 1
 						Exit While
@@ -240,25 +240,25 @@ Public Class clsConfig
 						' The item name before "=" is compared case-insensitively but
 						' untrimmed, so "key = v" does not match "key".
 						If strs(0).ToLower = cfgItem.ToLower Then
-							PrintLine(FileNumber:=fNum, Output:=cfgItem & "=" & cfgValue)
+							PrintLine(fNum, cfgItem & "=" & cfgValue)
 							' Skipping the old line drops the previous value.
 							i += 1
 							flg = 1
 							Exit While
 
 						Else
-							PrintLine(FileNumber:=fNum, Output:=txts(i))
+							PrintLine(fNum, txts(i))
 						End If
 					End If
 					i += 1
 				End While
 				' The section ran to the end of the file without a match.
 				If flg = 0 Then
-					PrintLine(FileNumber:=fNum, Output:=cfgItem & "=" & cfgValue)
+					PrintLine(fNum, cfgItem & "=" & cfgValue)
 					flg = 1
 				End If
 			Else
-				PrintLine(FileNumber:=fNum, Output:=txts(i))
+				PrintLine(fNum, txts(i))
 				i += 1
 			End If
 			If i >= txts.Count Then
@@ -267,8 +267,8 @@ Public Class clsConfig
 		End While
 		' flg stays 0 only when no section matched.
 		If flg = 0 Then
-			PrintLine(FileNumber:=fNum, Output:="[" & cfgParam & "]")
-			PrintLine(FileNumber:=fNum, Output:=cfgItem & "=" & cfgValue)
+			PrintLine(fNum, "[" & cfgParam & "]")
+			PrintLine(fNum, cfgItem & "=" & cfgValue)
 		End If
 		FileClose(New Integer() {fNum})
 	End Sub

@@ -154,7 +154,7 @@ Public Class clsMail
             Dim l As New ArrayList
             Dim sHeaders As String
             Dim i As Integer
-            Dim strMail As straMail = POP3.Item(Index)
+            Dim strMail As straMail = POP3.OneMail(Index)
             ' Each non-empty value becomes its own "Name value" line, so a repeated header gives
             ' several lines. The body always comes last.
             For i = 0 To strMail.OrgHeaders.Length - 1
@@ -179,7 +179,7 @@ Public Class clsMail
             If POP3 Is Nothing Then
                 Return Nothing
             End If
-            Dim strMail As straMail = POP3.Item(Index)
+            Dim strMail As straMail = POP3.OneMail(Index)
             Return strMail
         End Get
     End Property

@@ -471,7 +471,7 @@ Partial Class frmMain
                 ' Lets the status and progress bar repaint. Controls are disabled, so user actions
                 ' cannot start another receive.
                 Application.DoEvents()
-                Dim T_Header As strsHeader = Mail.Item(Jct)
+                Dim T_Header As strsHeader = Mail.Header(Jct)
                 Dim oneMailLine As ArrayList = Mail.ReadMail(Jct)
 
                 All.Add(T_Header)
@@ -649,8 +649,9 @@ Partial Class frmMain
         Call TimerCnt(False)
         If Agree Then
             PutHozonMail(HozonMailFileName, HozonMail)
+            AccountsInfo.Close()
+            File.Delete(MapTmpFile)
         End If
-        File.Delete(MapTmpFile)
 
         Try
             ' Errors are ignored so closing is never stopped by a missing or busy work folder.

@@ -1,0 +1,128 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the program as a person would: a WinForms timer waits for each expected form to be the
+''' top one and answers it (fills controls, clicks buttons). Errors raised on the UI thread and
+''' steps never reached are kept in Failures.
+''' </summary>
+Friend Class Driver
+    Private ReadOnly steps As New List(Of KeyValuePair(Of String, Action(Of Form)))
+    Private index As Integer
+    Private deadline As Date
+    Private WithEvents clock As New Timer With {.Interval = 50}
+    Friend ReadOnly Failures As New List(Of String)
+    ''' <summary>The texts of the message boxes answered, in order.</summary>
+    Friend ReadOnly Messages As New List(Of String)
+
+    ''' <summary>Waits for a form of that type name (MessageBoxForm for MsgBox) and runs act on it.</summary>
+    Friend Function Answer(ByVal formType As String, ByVal act As Action(Of Form)) As Driver
+        steps.Add(New KeyValuePair(Of String, Action(Of Form))(formType, act))
+        Return Me
+    End Function
+
+    ''' <summary>Waits for a message box, keeps its text and presses the given answer.</summary>
+    Friend Function Message(Optional ByVal result As DialogResult = DialogResult.OK) As Driver
+        Return Answer("MessageBoxForm", Sub(f)
+                                            Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                            f.DialogResult = result
+                                        End Sub)
+    End Function
+
+    ''' <summary>Shows a new frmMain modally, as the program's start does, until it closes.</summary>
+    Friend Sub RunMain()
+        Run(New frmMain())
+    End Sub
+
+    Friend Sub Run(ByVal main As Form)
+        Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) Fail(e.Exception.ToString())
+        AddHandler Application.ThreadException, handler
+        deadline = Now.AddSeconds(30)
+        clock.Start()
+        Try
+            main.ShowDialog()
+        Finally
+            clock.Stop()
+            RemoveHandler Application.ThreadException, handler
+        End Try
+        If index < steps.Count Then Failures.Add("never reached: " & steps(index).Key & " (step " & index & ")")
+        Assert.True(Failures.Count = 0, String.Join(vbLf, Failures))
+    End Sub
+
+    Private Sub Fail(ByVal why As String)
+        Failures.Add(why)
+        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+            Application.OpenForms(i).Close()
+        Next
+    End Sub
+
+    Private Sub clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles clock.Tick
+        If index >= steps.Count Then Return
+        If Now > deadline Then
+            index = steps.Count
+            Fail("timed out")
+            Return
+        End If
+        Dim top As Form = Nothing
+        For Each f As Form In Application.OpenForms
+            If f.Visible Then top = f
+        Next
+        If top Is Nothing OrElse top.GetType().Name <> steps(index).Key Then Return
+        ' The index moves first: the action may open a modal dialog whose own steps follow.
+        Dim act As Action(Of Form) = steps(index).Value
+        index += 1
+        act(top)
+    End Sub
+End Class
+
+''' <summary>
+''' Each test starts in a clean current folder with no mmap.cfg beside mmap.exe, and the
+''' program's shared state cleared; the folder and the config are removed afterwards.
+''' </summary>
+Public MustInherit Class ProgramTest
+    Implements IDisposable
+
+    Friend Const MailUser As String = "mmaptest"
+    Friend Const MailPass As String = "mmappass"
+    Friend Const MailAddr As String = MailUser & "@localhost.localdomain"
+    Friend ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "mmap-test-" & Guid.NewGuid().ToString("N"))
+    Friend ReadOnly CfgFile As String = Path.ChangeExtension(GetType(frmMain).Assembly.Location, ".cfg")
+
+    Protected Sub New()
+        Directory.CreateDirectory(Folder)
+        Environment.CurrentDirectory = Folder
+        File.Delete(CfgFile)
+        Account = New strAccount
+        HozonMail = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.CurrentDirectory = Path.GetTempPath()
+        Directory.Delete(Folder, True)
+        File.Delete(CfgFile)
+    End Sub
+
+    Friend Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>Accepts the terms and fills and confirms the first-run account dialog.</summary>
+    Friend Shared Function FirstStart(ByVal d As Driver, Optional ByVal deposit As Boolean = True) As Driver
+        Return d.Answer("fclsCaution", Sub(f) Ctl(Of Button)(f, "cmdAccept").PerformClick()) _
+                .Answer("fclsAccount", Sub(f) FillAccount(f, deposit))
+    End Function
+
+    Friend Shared Sub FillAccount(ByVal f As Form, ByVal deposit As Boolean)
+        Ctl(Of TextBox)(f, "txtUser").Text = MailUser
+        Ctl(Of TextBox)(f, "txtPass").Text = MailPass
+        Ctl(Of TextBox)(f, "txtMail").Text = MailAddr
+        Ctl(Of TextBox)(f, "txtPOP3").Text = "localhost"
+        Ctl(Of TextBox)(f, "txtSMTP").Text = "localhost"
+        Ctl(Of CheckBox)(f, "NoDelete").Checked = deposit
+        Ctl(Of CheckBox)(f, "SendAfterRecive").Checked = False
+        Ctl(Of Button)(f, "cmdOK").PerformClick()
+    End Sub
+End Class
