@@ -12,6 +12,7 @@ Imports System.Reflection
 Friend Class Driver
     Private ReadOnly steps As New List(Of KeyValuePair(Of String, Action(Of Form)))
     Private index As Integer
+    Private posted As Boolean
     Private deadline As Date
     Private WithEvents clock As New Timer With {.Interval = 50}
     Friend ReadOnly Failures As New List(Of String)
@@ -60,7 +61,7 @@ Friend Class Driver
     End Sub
 
     Private Sub clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles clock.Tick
-        If index >= steps.Count Then Return
+        If index >= steps.Count OrElse posted Then Return
         If Now > deadline Then
             index = steps.Count
             Fail("timed out")
@@ -71,10 +72,15 @@ Friend Class Driver
             If f.Visible Then top = f
         Next
         If top Is Nothing OrElse top.GetType().Name <> steps(index).Key Then Return
-        ' The index moves first: the action may open a modal dialog whose own steps follow.
+        ' The index moves first: the action may open a modal dialog whose own steps follow. It
+        ' runs after this tick returns, since Mono fires no tick of a timer still in its handler.
         Dim act As Action(Of Form) = steps(index).Value
         index += 1
-        act(top)
+        posted = True
+        top.BeginInvoke(Sub()
+                            posted = False
+                            act(top)
+                        End Sub)
     End Sub
 End Class
 
