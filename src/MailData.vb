@@ -56,8 +56,8 @@ Public Class MailData
                 strFileName = objAtt.FileName
                 SaveFileDialog.FileName = objAtt.FileName
                 If SaveFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    objAtt.FileName = SaveFileDialog.FileName
-                    objAtt.save("")
+                    objAtt.FileName = IO.Path.GetFileName(SaveFileDialog.FileName)
+                    objAtt.save(IO.Path.GetDirectoryName(SaveFileDialog.FileName) & IO.Path.DirectorySeparatorChar)
                 End If
                 objAtt.FileName = strFileName
             Next
@@ -79,7 +79,7 @@ Public Class MailData
                 ReDim objB(CInt(objSr.Length) - 1)
                 objSr.Read(objB, 0, CInt(objSr.Length))
                 objAttach.Attachment = objB
-                objBuff = Split(OpenFileDialog1.FileName, "\")
+                objBuff = Split(OpenFileDialog1.FileName, IO.Path.DirectorySeparatorChar)
                 objAttach.FileName = objBuff(objBuff.Length - 1)
                 objSr.Close()
                 objMailData.Attachment.Add(objAttach)

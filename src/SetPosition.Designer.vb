@@ -103,7 +103,6 @@ Partial Public Class SetPosition
         '
         'cmdOK
         '
-        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdOK.Enabled = False
         Me.cmdOK.Location = New System.Drawing.Point(232, 460)
         Me.cmdOK.Name = "cmdOK"

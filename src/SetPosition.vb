@@ -19,7 +19,6 @@ Partial Public Class SetPosition
 
     Private cFlag As Boolean
     Private mapfan As Boolean
-    Private closeflag As Boolean
 
     Public ReadOnly Property CancelFlag() As Boolean
         Get
@@ -39,24 +38,20 @@ Partial Public Class SetPosition
         strAddress = MailData1.ToAddress.Text
         If strAddress = "" Then
             MsgBox("宛先アドレスがありません。" & vbCrLf & "正しいアドレスを記入してください。")
-            closeflag = False
             Exit Sub
         End If
 
         If MailAddressCheck(strAddress) = False Then
-            closeflag = False
             Exit Sub
         End If
 
         strAddress = MailData1.CCAddress.Text
         If MailAddressCheck(strAddress, "CC") = False Then
-            closeflag = False
             Exit Sub
         End If
 
         strAddress = MailData1.BCCAddress.Text
         If MailAddressCheck(strAddress, "BCC") = False Then
-            closeflag = False
             Exit Sub
         End If
 
@@ -140,7 +135,6 @@ Partial Public Class SetPosition
 
     Private Sub SetPosition_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         cFlag = True
-        closeflag = True
     End Sub
 
     Private Sub cmdConvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdConvert.Click
@@ -304,15 +298,5 @@ Partial Public Class SetPosition
     Public Sub GetStatus(ByVal sender As Object, ByVal strStatus As String) Handles objSMTPClient.ProgressStatusEvent
         ' Panels(1) is the second panel. The progress bar sits over the first one.
         StatusBar1.Panels(1).Text = strStatus
-    End Sub
-
-    Private Sub SetPosition_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' cmdOK carries DialogResult.OK, so the dialog closes after the click even when validation
-        ' fails. A False closeflag cancels that one close and then resets, so later closes go
-        ' through.
-        If closeflag = False Then
-            e.Cancel = True
-            closeflag = True
-        End If
     End Sub
 End Class

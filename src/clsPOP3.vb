@@ -597,8 +597,8 @@ Public Class clsPOP3
             Return POP3ErrorCode.ConnectError
         End If
 
-        '切断
-        DisConnect()
+        'サーバーは QUIT で切断済みなので、ストリームを閉じるだけ
+        sClose()
 
         Return Indexs.Length
 

@@ -28,9 +28,15 @@ Friend Class Driver
     ''' <summary>Waits for a message box, keeps its text and presses the given answer.</summary>
     Friend Function Message(Optional ByVal result As DialogResult = DialogResult.OK) As Driver
         Return Answer("MessageBoxForm", Sub(f)
-                                            Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                            Messages.Add(BoxText(f))
                                             f.DialogResult = result
                                         End Sub)
+    End Function
+
+    ''' <summary>A message box's text, or the title of another form.</summary>
+    Private Shared Function BoxText(ByVal f As Form) As String
+        Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(field Is Nothing, f.Text, CStr(field.GetValue(f)))
     End Function
 
     ''' <summary>Shows a new frmMain modally, as the program's start does, until it closes.</summary>
@@ -62,15 +68,15 @@ Friend Class Driver
 
     Private Sub clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles clock.Tick
         If index >= steps.Count OrElse posted Then Return
-        If Now > deadline Then
-            index = steps.Count
-            Fail("timed out")
-            Return
-        End If
         Dim top As Form = Nothing
         For Each f As Form In Application.OpenForms
             If f.Visible Then top = f
         Next
+        If Now > deadline Then
+            Fail("timed out waiting for " & steps(index).Key & " (step " & index & ") over " & If(top Is Nothing, "nothing", top.GetType().Name & " " & BoxText(top)))
+            index = steps.Count
+            Return
+        End If
         If top Is Nothing OrElse top.GetType().Name <> steps(index).Key Then Return
         ' The index moves first: the action may open a modal dialog whose own steps follow. It
         ' runs after this tick returns, since Mono fires no tick of a timer still in its handler.
@@ -79,7 +85,11 @@ Friend Class Driver
         posted = True
         top.BeginInvoke(Sub()
                             posted = False
-                            act(top)
+                            Try
+                                act(top)
+                            Catch ex As Exception
+                                Fail(ex.ToString())
+                            End Try
                         End Sub)
     End Sub
 End Class
@@ -97,12 +107,60 @@ Public MustInherit Class ProgramTest
     Friend ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "mmap-test-" & Guid.NewGuid().ToString("N"))
     Friend ReadOnly CfgFile As String = Path.ChangeExtension(GetType(frmMain).Assembly.Location, ".cfg")
 
+    Friend Const Mailbox As String = "/var/mail/" & MailUser
+    Friend Const PositionLink As String = "http://walk.eznavi.jp/map/?datum=1&unit=0&lat=+35.39.29.157&lon=+139.44.28.869&fm=0"
+
     Protected Sub New()
         Directory.CreateDirectory(Folder)
         Environment.CurrentDirectory = Folder
         File.Delete(CfgFile)
         Account = New strAccount
         HozonMail = Nothing
+        AddressBook = Nothing
+        File.WriteAllText(Mailbox, "")
+    End Sub
+
+    ''' <summary>The raw messages in the mbox file of the test user, each from its "From " line.</summary>
+    Friend Shared Function MailboxMessages() As List(Of String)
+        Dim list As New List(Of String)
+        For Each line As String In File.ReadAllLines(Mailbox)
+            If line.StartsWith("From ") Then list.Add("")
+            If list.Count > 0 Then list(list.Count - 1) &= line & vbLf
+        Next
+        Return list
+    End Function
+
+    ''' <summary>Waits until postfix has delivered that many messages to the mailbox.</summary>
+    Friend Shared Sub WaitForMails(ByVal count As Integer)
+        Dim limit As Date = Now.AddSeconds(20)
+        While MailboxMessages().Count < count AndAlso Now < limit
+            Threading.Thread.Sleep(200)
+        End While
+        Assert.Equal(count, MailboxMessages().Count)
+    End Sub
+
+    ''' <summary>Puts a mail in the test mailbox through the program's own SMTP client.</summary>
+    Friend Shared Sub Deliver(ByVal subject As String, ByVal body As String)
+        Dim client As New SMTPClient
+        client.Address = "localhost"
+        client.MailData = New LocalMailData With {.FromAddress = MailAddr, .ToAddress = MailAddr, .Subject = subject, .Body = body}
+        Assert.True(client.Send())
+    End Sub
+
+    ''' <summary>Answers Mono's open or save dialog (a DialogForm) with that file.</summary>
+    Friend Shared Sub ChooseFile(ByVal f As Form, ByVal file As String)
+        For Each c As Control In f.Controls
+            If TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then c.Text = file
+            If TypeOf c Is Button AndAlso (c.Text = "Open" Or c.Text = "Save") Then c.Tag = "accept"
+        Next
+        For Each c As Control In f.Controls
+            If CStr(c.Tag) = "accept" Then CType(c, Button).PerformClick()
+        Next
+    End Sub
+
+    ''' <summary>Clicks a toolbar button as the mouse would, through the toolbar's ButtonClick.</summary>
+    Friend Shared Sub ClickToolButton(ByVal bar As ToolBar, ByVal index As Integer)
+        bar.GetType().GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(bar, {New ToolBarButtonClickEventArgs(bar.Buttons(index))})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
