@@ -200,10 +200,10 @@ Partial Class frmMain
         Dim strTmp() As String = strVer.Split(".")
         Me.Text = Me.ProductName & "  Ver " & strTmp(0) & "." & strTmp(1) & VerBeta
 
-        Dim strPath() As String = [Assembly].GetExecutingAssembly().Location.Split("\")
+        Dim strPath() As String = [Assembly].GetExecutingAssembly().Location.Split(Path.DirectorySeparatorChar)
         ' Replaces the executable's file name so the help file is looked up next to it.
         strPath(strPath.Length - 1) = "help.chm"
-        Me.HelpProvider1.HelpNamespace = Join(strPath, "\")
+        Me.HelpProvider1.HelpNamespace = Join(strPath, Path.DirectorySeparatorChar)
 
         ' Stopped before any dialog so no tick can start a receive during setup.
         Timer1.Enabled = False

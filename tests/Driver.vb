@@ -13,6 +13,7 @@ Friend Class Driver
     Private ReadOnly steps As New List(Of KeyValuePair(Of String, Action(Of Form)))
     Private index As Integer
     Private posted As Boolean
+    Private ReadOnly running As New List(Of Form)
     Private deadline As Date
     Private WithEvents clock As New Timer With {.Interval = 50}
     Friend ReadOnly Failures As New List(Of String)
@@ -77,7 +78,8 @@ Friend Class Driver
             index = steps.Count
             Return
         End If
-        If top Is Nothing OrElse top.GetType().Name <> steps(index).Key Then Return
+        ' A form whose action is still running (pumping messages or in a modal dialog) waits.
+        If top Is Nothing OrElse top.GetType().Name <> steps(index).Key OrElse running.Contains(top) Then Return
         ' The index moves first: the action may open a modal dialog whose own steps follow. It
         ' runs after this tick returns, since Mono fires no tick of a timer still in its handler.
         Dim act As Action(Of Form) = steps(index).Value
@@ -85,10 +87,13 @@ Friend Class Driver
         posted = True
         top.BeginInvoke(Sub()
                             posted = False
+                            running.Add(top)
                             Try
                                 act(top)
                             Catch ex As Exception
                                 Fail(ex.ToString())
+                            Finally
+                                running.Remove(top)
                             End Try
                         End Sub)
     End Sub
@@ -158,9 +163,22 @@ Public MustInherit Class ProgramTest
         Next
     End Sub
 
+    ''' <summary>Puts position mails with these subjects in the mailbox, one after another.</summary>
+    Friend Shared Sub DeliverPositions(ByVal ParamArray subjects As String())
+        For i As Integer = 0 To subjects.Length - 1
+            Deliver(subjects(i), PositionLink)
+            WaitForMails(i + 1)
+        Next
+    End Sub
+
+    ''' <summary>Raises a protected event method (OnDoubleClick, OnButtonClick) as a mouse would.</summary>
+    Friend Shared Sub Raise(ByVal c As Control, ByVal method As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
+    End Sub
+
     ''' <summary>Clicks a toolbar button as the mouse would, through the toolbar's ButtonClick.</summary>
     Friend Shared Sub ClickToolButton(ByVal bar As ToolBar, ByVal index As Integer)
-        bar.GetType().GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(bar, {New ToolBarButtonClickEventArgs(bar.Buttons(index))})
+        Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(index)))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
