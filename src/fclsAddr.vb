@@ -92,7 +92,7 @@ Partial Public Class fclsAddr
         If tmpStr <> "" Then Me.OpenFileDialog1.InitialDirectory = tmpStr
         If Me.OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Only the folder is remembered, for example "C:\data\a.csv" gives "C:\data".
-            cnf("Path") = OpenFileDialog1.FileName.Substring(0, OpenFileDialog1.FileName.LastIndexOf("\"c))
+            cnf("Path") = OpenFileDialog1.FileName.Substring(0, OpenFileDialog1.FileName.LastIndexOf(IO.Path.DirectorySeparatorChar))
             mCH = FreeFile()
             FileOpen(mCH, OpenFileDialog1.FileName, OpenMode.Input, OpenAccess.Read)
 
