@@ -125,13 +125,15 @@ Public MustInherit Class ProgramTest
         File.WriteAllText(Mailbox, "")
     End Sub
 
-    ''' <summary>The raw messages in the mbox file of the test user, each from its "From " line.</summary>
+    ''' <summary>The raw messages in the mbox file of the test user, each from its "From " line,
+    ''' leaving out the folder data that dovecot keeps there as a message of its own.</summary>
     Friend Shared Function MailboxMessages() As List(Of String)
         Dim list As New List(Of String)
         For Each line As String In File.ReadAllLines(Mailbox)
             If line.StartsWith("From ") Then list.Add("")
             If list.Count > 0 Then list(list.Count - 1) &= line & vbLf
         Next
+        list.RemoveAll(Function(m) m.StartsWith("From MAILER_DAEMON"))
         Return list
     End Function
 

@@ -102,7 +102,12 @@ Public Class MailTests
     <InlineData(True)>
     Public Sub Receive_lists_only_position_mails_and_deletes_them_unless_kept(ByVal keep As Boolean)
         Deliver("plain", "no position here")
-        Deliver("position", PositionLink)
+        ' The position mail comes from another mailer, with a Shift-JIS subject.
+        Dim subject As String = Convert.ToBase64String(Text.Encoding.GetEncoding("shift_jis").GetBytes("位置"))
+        Dim sendmail As Process = Process.Start(New ProcessStartInfo("/usr/sbin/sendmail", "-t") With {.UseShellExecute = False, .RedirectStandardInput = True})
+        sendmail.StandardInput.Write("To: " & MailAddr & vbLf & "Subject: =?Shift_JIS?B?" & subject & "?=" & vbLf & vbLf & PositionLink & vbLf)
+        sendmail.StandardInput.Close()
+        sendmail.WaitForExit()
         WaitForMails(2)
         Dim d As New Driver
         FirstStart(d, keep) _
@@ -110,7 +115,7 @@ Public Class MailTests
                                 Dim m As frmMain = CType(f, frmMain)
                                 m.mnuRecive.PerformClick()
                                 Assert.Equal(1, m.ListView1.Items.Count)
-                                Assert.Equal("position", m.ListView1.Items(0).SubItems(3).Text)
+                                Assert.Equal("位置", m.ListView1.Items(0).SubItems(3).Text)
                                 m.Close()
                             End Sub)
         d.RunMain()
@@ -157,6 +162,7 @@ Public Class MailTests
                                     Ctl(Of ComboBox)(f, "cmbMapSel").SelectedIndex = 2
                                     Ctl(Of CheckBox)(f, "chkAutoRecive").Checked = True
                                     Ctl(Of ComboBox)(f, "cmbReciveCycle").SelectedItem = "5"
+                                    Ctl(Of CheckBox)(f, "NoDelete").Checked = False
                                     Ctl(Of Button)(f, "cmdOK").PerformClick()
                                 End Sub) _
          .Answer("frmMain", Sub(f)
@@ -175,6 +181,9 @@ Public Class MailTests
                                 m.Close()
                             End Sub)
         d.RunMain()
+        ' The account change was in force at once: the received mail left the server.
+        Assert.Empty(MailboxMessages())
+        Assert.False(New clsAccount("acc").Accounts(0).MailDeposit)
         Dim cfg As String = File.ReadAllText(CfgFile)
         Assert.Contains("Map=2", cfg)
         Assert.Contains("Intaval=5", cfg)
