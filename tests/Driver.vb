@@ -193,7 +193,8 @@ Public MustInherit Class ProgramTest
         Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
-    ''' <summary>Accepts the terms and fills and confirms the first-run account dialog.</summary>
+    ''' <summary>Accepts the terms and fills and confirms the first-run account dialog, keeping its
+    ''' receive-before-send default.</summary>
     Friend Shared Function FirstStart(ByVal d As Driver, Optional ByVal deposit As Boolean = True) As Driver
         Return d.Answer("fclsCaution", Sub(f) Ctl(Of Button)(f, "cmdAccept").PerformClick()) _
                 .Answer("fclsAccount", Sub(f) FillAccount(f, deposit))
@@ -206,7 +207,6 @@ Public MustInherit Class ProgramTest
         Ctl(Of TextBox)(f, "txtPOP3").Text = "localhost"
         Ctl(Of TextBox)(f, "txtSMTP").Text = "localhost"
         Ctl(Of CheckBox)(f, "NoDelete").Checked = deposit
-        Ctl(Of CheckBox)(f, "SendAfterRecive").Checked = False
         Ctl(Of Button)(f, "cmdOK").PerformClick()
     End Sub
 End Class
