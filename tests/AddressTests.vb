@@ -65,8 +65,6 @@ Public Class AddressTests
         Dim exported As String = Path.Combine(Folder, "out.csv")
         File.WriteAllLines(good, {header, entries(0), entries(1)}, Text.Encoding.Default)
         File.WriteAllLines(bad, {header, "c@example.jp,Cさん,03", "short,line"}, Text.Encoding.Default)
-        ' Mono's file dialog opens on the desktop folder and complains when there is none.
-        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim d As New Driver
         FirstStart(d) _
          .Answer("frmMain", Sub(f) CType(f, frmMain).mnuAddrs.PerformClick()) _

@@ -123,6 +123,8 @@ Public MustInherit Class ProgramTest
         HozonMail = Nothing
         AddressBook = Nothing
         File.WriteAllText(Mailbox, "")
+        ' Mono's file dialog opens on the desktop folder and complains when there is none.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
     End Sub
 
     ''' <summary>The raw messages in the mbox file of the test user, each from its "From " line,
@@ -156,13 +158,12 @@ Public MustInherit Class ProgramTest
 
     ''' <summary>Answers Mono's open or save dialog (a DialogForm) with that file.</summary>
     Friend Shared Sub ChooseFile(ByVal f As Form, ByVal file As String)
+        Dim accept As Button = Nothing
         For Each c As Control In f.Controls
             If TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then c.Text = file
-            If TypeOf c Is Button AndAlso (c.Text = "Open" Or c.Text = "Save") Then c.Tag = "accept"
+            If TypeOf c Is Button AndAlso (c.Text = "Open" Or c.Text = "Save") Then accept = CType(c, Button)
         Next
-        For Each c As Control In f.Controls
-            If CStr(c.Tag) = "accept" Then CType(c, Button).PerformClick()
-        Next
+        accept.PerformClick()
     End Sub
 
     ''' <summary>Puts position mails with these subjects in the mailbox, one after another.</summary>

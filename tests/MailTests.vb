@@ -128,8 +128,6 @@ Public Class MailTests
         Dim attached As String = Path.Combine(Folder, "photo.bin")
         Dim bytes As Byte() = {0, 1, 2, 250, 251, 252, 65, 66}
         File.WriteAllBytes(attached, bytes)
-        ' Mono's file dialog opens on the desktop folder and complains when there is none.
-        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim d As New Driver
         FirstStart(d) _
          .Answer("frmMain", Sub(f) CType(f, frmMain).mnuSend.PerformClick()) _
