@@ -216,7 +216,8 @@ Partial Class frmMain
             If ooClsCaution.accept Then
                 oConfig.Item("Accept") = "OK"
             Else
-                Me.Close()
+                ' Closed after Load returns: the run loop is still showing this form.
+                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
                 Return
             End If
             ooClsCaution = Nothing

@@ -40,18 +40,23 @@ Friend Class Driver
         Return If(field Is Nothing, f.Text, CStr(field.GetValue(f)))
     End Function
 
-    ''' <summary>Shows a new frmMain modally, as the program's start does, until it closes.</summary>
+    ''' <summary>Shows a new frmMain modally until it closes.</summary>
     Friend Sub RunMain()
-        Run(New frmMain())
+        Run(Sub() Call New frmMain().ShowDialog())
     End Sub
 
-    Friend Sub Run(ByVal main As Form)
+    ''' <summary>Starts the program as `mono mmap.exe` does, through My.MyApplication's Run.</summary>
+    Friend Sub Start()
+        Run(Sub() Call New Global.mmap.My.MyApplication().Run(New String() {}))
+    End Sub
+
+    Private Sub Run(ByVal show As Action)
         Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) Fail(e.Exception.ToString())
         AddHandler Application.ThreadException, handler
         deadline = Now.AddSeconds(30)
         clock.Start()
         Try
-            main.ShowDialog()
+            show()
         Finally
             clock.Stop()
             RemoveHandler Application.ThreadException, handler

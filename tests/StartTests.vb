@@ -7,7 +7,7 @@ Public Class StartTests
     Public Sub Declining_the_terms_closes_the_program_and_writes_no_accept()
         Dim d As New Driver
         d.Answer("fclsCaution", Sub(f) Ctl(Of Button)(f, "cmdDecline").PerformClick())
-        d.RunMain()
+        d.Start()
         Assert.DoesNotContain("Accept=OK", File.ReadAllText(CfgFile))
     End Sub
 
