@@ -53,7 +53,7 @@ Public Class clsAccount
 			AccNum = -1
 			Do While Not EOF(fNum)
 				Dim buf As String = LineInput(fNum)
-				If buf.Chars(0) = "["c Then
+				If buf.StartsWith("[") Then
 					Dim fIndex As Integer = buf.IndexOf("]"c)
 					If fIndex <> -1 Then
 						Dim accTitle As String = buf.Substring(1, fIndex - 1)
@@ -63,7 +63,7 @@ Public Class clsAccount
 						cnt += 1
 					End If
 				ElseIf AccNum > -1 Then
-					Dim strs() As String = buf.Split(New Char() {"="c})
+					Dim strs() As String = buf.Split(New Char() {"="c}, 2)
 					Dim i As Integer
 					' Keys match exactly and case-sensitively. An unknown key leaves i at
 					' ParamName.Length, which matches no Case and is skipped.
@@ -165,6 +165,7 @@ Public Class clsAccount
 	''' </summary>
 	Default Friend Property Account(ByVal Title As String) As strAccount
 		Get
+			If accs Is Nothing Then Return (New strAccount)
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf
@@ -191,6 +192,7 @@ Public Class clsAccount
 	End Property
 	Friend ReadOnly Property UserName(ByVal Title As String) As String
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.UserName
@@ -201,6 +203,7 @@ Public Class clsAccount
 	End Property
 	Friend ReadOnly Property Password(ByVal Title As String) As String
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.Password
@@ -211,6 +214,7 @@ Public Class clsAccount
 	End Property
 	Friend ReadOnly Property MailAddress(ByVal Title As String) As String
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.MailAddress
@@ -221,6 +225,7 @@ Public Class clsAccount
 	End Property
 	Friend ReadOnly Property POP3(ByVal Title As String) As String
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.POP3
@@ -231,6 +236,7 @@ Public Class clsAccount
 	End Property
 	Friend ReadOnly Property SMTP(ByVal Title As String) As String
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.SMTP
@@ -244,6 +250,7 @@ Public Class clsAccount
 	''' </summary>
 	Friend ReadOnly Property MailDeposit(ByVal Title As String) As Boolean
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.MailDeposit
@@ -254,6 +261,7 @@ Public Class clsAccount
 	End Property
 	Friend ReadOnly Property SendAfterRecive(ByVal Title As String) As Boolean
 		Get
+			If accs Is Nothing Then Return Nothing
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf.SendAfterRecive
@@ -278,12 +286,12 @@ Public Class clsAccount
 		End Get
 	End Property
 	''' <summary>
-	''' Removes every account with that title. accs becomes Nothing when none remain, so Close
-	''' then writes nothing.
+	''' Removes every account with that title and returns how many were removed. When none
+	''' remain, accs is left empty, so Close writes a file without accounts.
 	''' </summary>
 	Friend Function DeleteAccount(ByVal AccountTitle As String) As Integer
 		Dim tacc() As strAccount = CType(accs.Clone, strAccount())
-		accs = Nothing
+		accs = New strAccount() {}
 
 		Dim i As Integer = 0, ret As Integer
 		For Each buf As strAccount In tacc
@@ -293,6 +301,7 @@ Public Class clsAccount
 				i += 1
 			End If
 		Next
+		ret = tacc.Length - i
 		Return ret
 	End Function
 	Friend ReadOnly Property FileName() As String

@@ -70,7 +70,7 @@ Public Class clsConfig
 		While Not EOF(fNum)
 			Dim buf As String = LineInput(fNum)
 
-			If buf.Chars(0) = "["c Then
+			If buf.StartsWith("[") Then
 				nPos = buf.IndexOf("]"c)
 
 				If nPos <> -1 Then
@@ -80,12 +80,11 @@ Public Class clsConfig
 
 						While Not EOF(fNum)
 							Dim strs() As String, buf2 As String = LineInput(fNum)
-							If buf2.Chars(0) = "["c Then
+							If buf2.StartsWith("[") Then
 								FileClose(New Integer() {fNum})
 								Return ret
 							Else
-								' Only the text before a second "=" is kept as the value.
-								strs = buf2.Split(New Char() {"="c})
+								strs = buf2.Split(New Char() {"="c}, 2)
 								If strs.Length >= 2 Then
 									ReDim Preserve ret.Parameter(iNum)
 									ret.Parameter(iNum).item = strs(0).Trim
@@ -115,7 +114,7 @@ Public Class clsConfig
 		While Not EOF(fNum)
 			Dim buf As String = LineInput(fNum)
 
-			If buf.Chars(0) = "["c Then
+			If buf.StartsWith("[") Then
 				nPos = buf.IndexOf("]"c)
 
 				If nPos <> -1 Then
@@ -124,11 +123,11 @@ Public Class clsConfig
 
 						While Not EOF(fNum)
 							Dim strs() As String, buf2 As String = LineInput(fNum)
-							If buf2.Chars(0) = "["c Then
+							If buf2.StartsWith("[") Then
 								FileClose(New Integer() {fNum})
 								Return ""
 							Else
-								strs = buf2.Split(New Char() {"="c})
+								strs = buf2.Split(New Char() {"="c}, 2)
 								If strs.Length >= 2 Then
 									If strs(0).Trim.ToLower = ParamItem.ToLower Then
 										FileClose(New Integer() {fNum})
@@ -223,23 +222,21 @@ Public Class clsConfig
 		Dim strs() As String
 		While i < txts.Count
 			fIndex = txts(i).IndexOf("]"c)
-			' AndAlso keeps Substring from running when no "]" is found, since the left side
-			' is then False.
-			If (fIndex <> -1) And (txts(i).Chars(0) = "["c) AndAlso _
+			' AndAlso keeps Chars and Substring from running on an empty line or a line
+			' without "]".
+			If (fIndex <> -1) AndAlso (txts(i).Chars(0) = "["c) AndAlso _
 			 ((txts(i).Substring(1, fIndex - 1)).ToLower = cfgParam.ToLower) Then
 				PrintLine(fNum, txts(i))
 				i += 1
 				While i < txts.Count
-					If txts(i).Chars(0) = "["c Then
+					If txts(i).StartsWith("[") Then
 						PrintLine(fNum, cfgItem & "=" & cfgValue)
-						i -= 1
 						flg = 1
 						Exit While
 					Else
 						strs = txts(i).Split("="c)
-						' The item name before "=" is compared case-insensitively but
-						' untrimmed, so "key = v" does not match "key".
-						If strs(0).ToLower = cfgItem.ToLower Then
+						' The item name before "=" is compared trimmed and case-insensitively.
+						If strs(0).Trim.ToLower = cfgItem.ToLower Then
 							PrintLine(fNum, cfgItem & "=" & cfgValue)
 							' Skipping the old line drops the previous value.
 							i += 1

@@ -52,16 +52,16 @@ Module mEncDec
         Dim decryptor As ICryptoTransform = des.CreateDecryptor()
         ''読み込み用CryptoStream
         Dim cs As New CryptoStream(msIn, decryptor, CryptoStreamMode.Read)
-        ''複号化されたストリームを読み込む StreamReaderの作成
-        Dim SW As New StreamWriter(outfileName, False, System.Text.Encoding.GetEncoding("sjis"))
-        Dim sr As New StreamReader(cs, System.Text.Encoding.GetEncoding("sjis"))
-        ' 結果
-        SW.Write(sr.ReadToEnd)
-        SW.Flush()
-        sr.Close()
-        SW.Close()
-        cs.Close()
-        msIn.Close()
+        ''複号化されたデータの出力先
+        Dim SW As New FileStream(outfileName, FileMode.Create, FileAccess.Write)
+        ' 結果 (バイトのまま書き出す)
+        Try
+            cs.CopyTo(SW)
+            SW.Flush()
+        Finally
+            SW.Close()
+            msIn.Close()
+        End Try
     End Sub
 
     Private Function ResizeBytesArray(ByVal bytes() As Byte, ByVal newSize As Integer) As Byte()
@@ -74,12 +74,13 @@ Module mEncDec
                 newBytes(i) = bytes(i)
             Next
         Else
+            Array.Copy(bytes, newBytes, newSize)
             j = 0
             For i = newSize To (bytes.Length - 1)
                 pos = j
-                newBytes(pos) = CByte(newBytes(pos) ^ bytes(i))
+                newBytes(pos) = CByte(newBytes(pos) Xor bytes(i))
                 j += 1
-                If j >= (newBytes.Length - 1) Then
+                If j >= newBytes.Length Then
                     j = 0
                 End If
             Next

@@ -206,9 +206,9 @@ Public MustInherit Class ProgramTest
                 .Answer("fclsAccount", Sub(f) FillAccount(f, deposit))
     End Function
 
-    Friend Shared Sub FillAccount(ByVal f As Form, ByVal deposit As Boolean)
+    Friend Shared Sub FillAccount(ByVal f As Form, ByVal deposit As Boolean, Optional ByVal password As String = MailPass)
         Ctl(Of TextBox)(f, "txtUser").Text = MailUser
-        Ctl(Of TextBox)(f, "txtPass").Text = MailPass
+        Ctl(Of TextBox)(f, "txtPass").Text = password
         Ctl(Of TextBox)(f, "txtMail").Text = MailAddr
         Ctl(Of TextBox)(f, "txtPOP3").Text = "localhost"
         Ctl(Of TextBox)(f, "txtSMTP").Text = "localhost"

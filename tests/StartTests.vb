@@ -33,7 +33,7 @@ Public Class StartTests
         d.Answer("fclsCaution", Sub(f) Ctl(Of Button)(f, "cmdAccept").PerformClick()) _
          .Answer("fclsAccount", Sub(f) Ctl(Of Button)(f, "cmdOK").PerformClick()) _
          .Message() _
-         .Answer("fclsAccount", Sub(f) FillAccount(f, True)) _
+         .Answer("fclsAccount", Sub(f) FillAccount(f, True, "pass=パスワード")) _
          .Answer("frmMain", Sub(f) f.Close())
         d.RunMain()
         Assert.Equal({"ユーザ名を入力してください。"}, d.Messages)
@@ -49,7 +49,18 @@ Public Class StartTests
         again.RunMain()
 
         Dim stored As strAccount = New clsAccount("acc").Accounts(0)
-        Assert.Equal({MailUser, MailPass, MailAddr, "localhost", "localhost"},
+        ' A password with "=" and Japanese text comes back whole.
+        Assert.Equal({MailUser, "pass=パスワード", MailAddr, "localhost", "localhost"},
                      {stored.UserName, stored.Password, stored.MailAddress, stored.POP3, stored.SMTP})
+    End Sub
+
+    <Fact>
+    Public Sub A_blank_line_in_the_settings_is_read_past_and_a_new_item_goes_into_its_section()
+        File.WriteAllLines(CfgFile, {"// WpOp Config File", "", "[Programs]", "Accept=OK", "[Recive]", "Intaval=0"})
+        Dim d As New Driver
+        d.Answer("fclsAccount", Sub(f) FillAccount(f, True)) _
+         .Answer("frmMain", Sub(f) f.Close())
+        d.RunMain()
+        Assert.Equal({"// WpOp Config File", "", "[Programs]", "Accept=OK", "Map=1", "[Recive]", "Intaval=0"}, File.ReadAllLines(CfgFile))
     End Sub
 End Class
