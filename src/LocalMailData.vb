@@ -183,7 +183,7 @@ Public Class LocalMailData
             'Message-Id: <sfieihfasdalfh@HOST.local.domain>
             '------------------------------------------------------------------------------
             strMessageID = GetMailHeader(strSource, "Message-Id:")
-            strMessageID = AbstractionByRegEx(strMessageID, "<?(.+)>?", 1)
+            strMessageID = AbstractionByRegEx(strMessageID, "<?([^<>\s]+)>?", 1)
 
             '------------------------------------------------------------------------------
             'To:
@@ -211,9 +211,9 @@ Public Class LocalMailData
             strContentType = GetMailHeader(strSource, "Content-Type:")
             ' The boundary must be taken from the full header before the next line cuts it down to
             ' the type. It must also be set before GetMailBody and GetMailAttachment, which both
-            ' read Me.strBoundary. With no boundary parameter it becomes "", which marks the
-            ' message as single-part.
-            strBoundary = AbstractionByRegEx(strContentType, "boundary=""([^""]+)""", 1)
+            ' read Me.strBoundary. The parameter may be quoted or not. With no boundary parameter
+            ' it becomes "", which marks the message as single-part.
+            strBoundary = AbstractionByRegEx(strContentType, "boundary=""?([^"";\r\n]+)", 1)
             ' Keeps only the first token followed by ';', so " multipart/mixed; boundary=..."
             ' gives "multipart/mixed". A type with no ';' after it gives "".
             strContentType = AbstractionByRegEx(strContentType, "([^ ]+);", 1)
@@ -317,8 +317,8 @@ Public Class LocalMailData
         strBoundary = makeNewBoundary()
 
         sbSource.Append("Date: " + makeNewMailDate() + vbCrLf)
-        sbSource.Append("From: " + strFrom_addr + vbCrLf)
-        sbSource.Append("To: " + strToAddress + vbCrLf)
+        sbSource.Append("From: " + makeEncodingAddress(strFrom_addr) + vbCrLf)
+        sbSource.Append("To: " + makeEncodingAddress(strToAddress) + vbCrLf)
         ' BCC copies pass Nothing here, which leaves the Cc line out.
         If Not strCCAddress Is Nothing Then
             sbSource.Append("Cc: ")
@@ -398,7 +398,7 @@ Public Class LocalMailData
             Next
 
             'バウンダリ降下
-            sbSource.Append(vbCrLf + "--" + strBoundary + vbCrLf + vbCrLf)
+            sbSource.Append(vbCrLf + "--" + strBoundary + "--" + vbCrLf + vbCrLf)
         Else
             sbSource.Append(objASCII.GetString(Encoding.Convert(Encoding.Unicode, Encoding.GetEncoding("ISO-2022-JP"), objBase.GetBytes(strMailBody))))
             sbSource.Append(vbCrLf)
@@ -435,6 +435,17 @@ Public Class LocalMailData
     End Function
 
 
+    ''' <summary>
+    '''   表示名が英数字以外なら、表示名だけをエンコードしたアドレス
+    ''' </summary>
+    Private Function makeEncodingAddress(ByVal strAddress As String) As String
+        Dim intPos As Integer = InStrRev(strAddress, "<")
+        If intPos <= 1 OrElse Not System.Text.RegularExpressions.Regex.IsMatch(strAddress, "[^\x00-\x7F]") Then
+            Return strAddress
+        End If
+        Return makeEncodingMailString(Trim(strAddress.Substring(0, intPos - 1))) & " " & strAddress.Substring(intPos - 1)
+    End Function
+
     ''' --------------------------------------------------------------------------------
     ''' <summary>
     '''   メール送信用に新しい日付を生成
@@ -451,10 +462,9 @@ Public Class LocalMailData
         tempDate = Now()
 
         ' Names come from fixed English tables, so the result does not depend on the current
-        ' culture. The offset is always +0900 whatever the local zone. Day and time parts are not
-        ' zero-padded, so 9:05:03 is written 9:5:3.
+        ' culture. The time is zero-padded, as in 09:05:03, and the offset is the local zone's.
         makeNewMailDate = strDayArray(tempDate.DayOfWeek) + ", " + tempDate.Day.ToString + " " + _
-        strMonthArray(tempDate.Month - 1) + " " + tempDate.Year.ToString + " " + tempDate.Hour.ToString + ":" + tempDate.Minute.ToString + ":" + tempDate.Second.ToString + " " + "+0900"
+        strMonthArray(tempDate.Month - 1) + " " + tempDate.Year.ToString + " " + tempDate.ToString("HH\:mm\:ss") + " " + tempDate.ToString("zzz").Replace(":", "")
     End Function
 
     ''' --------------------------------------------------------------------------------
@@ -522,10 +532,13 @@ Public Class LocalMailData
             ' The source is written as UTF-16 (Encoding.Unicode), not as ISO-2022-JP.
             Dim ws As New System.IO.StreamWriter(fs, System.Text.Encoding.Unicode)
 
-            ws.Write(strMailSource)
-            ws.Flush()
-            ws.Close()
-            fs.Close()
+            Try
+                ws.Write(strMailSource)
+                ws.Flush()
+            Finally
+                ws.Close()
+                fs.Close()
+            End Try
         Catch ex As Exception
             Throw New ArgumentException(ex.ToString)
         End Try
@@ -558,9 +571,9 @@ Public Class LocalMailData
         Dim i As Integer = 0
 
         Try
-            ' Only the text after the first occurrence of strDelimiter anywhere in the source is
-            ' read, and the match is case-sensitive.
-            Dim s() As String = Split(strSource, strDelimiter)
+            ' Only the text after the first line that starts with strDelimiter is read, and the
+            ' match ignores case.
+            Dim s() As String = System.Text.RegularExpressions.Regex.Split(strSource, "(?<=^|\n)" & System.Text.RegularExpressions.Regex.Escape(strDelimiter), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             ' When the delimiter does not occur, the result is "".
             If s.Length = 1 Then
                 sbTemp.Append("")
@@ -644,6 +657,8 @@ Public Class LocalMailData
                             Exit For
                         End If
                     End If
+                    ' No text/plain part so far: the body stays empty.
+                    targetBody = ""
                 Next
             End If
         Catch ex As Exception
@@ -749,17 +764,16 @@ Public Class LocalMailData
         Dim target() As String
         Dim strTemp, strBase64() As String
         Try
-            ' All tabs, CRLFs and spaces are removed, in unencoded text too, so "a b" becomes
-            ' "ab".
+            ' Tabs and CRLFs are removed and the ends trimmed; spaces inside the text stay.
             strSource = Replace(strSource, vbTab, "")
             strSource = Replace(strSource, vbCrLf, "")
-            strSource = Replace(strSource, " ", "")
+            strSource = Trim(strSource)
             ' Only the all-lowercase prefix is normalised. Other mixed-case forms are left
             ' undecoded.
             strSource = Replace(strSource, "=?ISO-2022-JP".ToLower, "=?ISO-2022-JP")
             ' The value is split on the prefix and then on "?=". For example,
-            ' "=?ISO-2022-JP?B?YWJj?=" gives the pieces "YWJj" and "", which decode to "abc" and
-            ' "".
+            ' "=?ISO-2022-JP?B?YWJj?=" gives the pieces "YWJj", decoded to "abc", and "", which
+            ' is blank and dropped.
             target = Split(strSource, "=?ISO-2022-JP?B?")
             For Each strTemp In target
                 strBase64 = Split(strTemp, "?=")
@@ -769,12 +783,17 @@ Public Class LocalMailData
                 Else
                     For intCount = 0 To strBase64.Length - 1
                         Try
+                            ' Only the piece before "?=" is encoded; the text after it is plain,
+                            ' and blank text between two encoded words is dropped.
+                            If intCount > 0 Then
+                                If Trim(strBase64(intCount)) <> "" Then sbTemp.Append(strBase64(intCount))
+                                Continue For
+                            End If
                             bytBase64 = Convert.FromBase64String(strBase64(intCount))
                             enc = Encoding.GetEncoding("ISO-2022-JP")
                             sbTemp.Append(enc.GetString(bytBase64))
                         Catch
-                            ' A piece that is not valid base64 is kept as plain text, so unencoded
-                            ' text after "?=" survives.
+                            ' An encoded piece that is not valid base64 is kept as plain text.
                             sbTemp.Append(strBase64(intCount))
                         End Try
                     Next

@@ -119,8 +119,11 @@ Public Class MailAttachment
                 ' FileMode.Create overwrites an existing file of the same name, unlike
                 ' LocalMailData.Save, which refuses.
                 Dim fs As New System.IO.FileStream(strPath, IO.FileMode.Create, IO.FileAccess.Write)
-                fs.Write(bytAttachment, 0, bytAttachment.Length)
-                fs.Close()
+                Try
+                    fs.Write(bytAttachment, 0, bytAttachment.Length)
+                Finally
+                    fs.Close()
+                End Try
             End If
         Catch ex As Exception
             Throw New ArgumentException(ex.ToString)

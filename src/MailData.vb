@@ -41,7 +41,7 @@ Public Class MailData
                     Next
                 End If
                 CCAddress.Text = objBuff.ToString
-                BCCAddress.Text = ""
+                BCCAddress.Text = If(objMailData.BCCAddress Is Nothing, "", Join(objMailData.BCCAddress, ","))
                 Subject.Text = objMailData.Subject
             End If
         End Set
@@ -86,6 +86,8 @@ Public Class MailData
                 AttachmentLabel.Text = objMailData.Attachment.Count & "個"
             Catch ex As Exception
                 Throw New ArgumentException(ex.ToString)
+            Finally
+                If objSr IsNot Nothing Then objSr.Close()
             End Try
         End If
     End Sub
@@ -125,9 +127,11 @@ Public Class MailData
 
         If objdg.CancelFlag = False Then
             GetAddress = objdg.mailaddress
+            objdg.Dispose()
             objdg = Nothing
         Else
             GetAddress = ""
+            objdg.Dispose()
             objdg = Nothing
         End If
 

@@ -39,9 +39,11 @@ Public Class MailTests
         d.RunMain()
         Dim copies As List(Of String) = MailboxMessages()
         Assert.Equal(3, copies.Count)
+        Dim zone As String = DateTimeOffset.Now.ToString("zzz").Replace(":", "")
         For Each copy As String In copies
             Dim headers As String = copy.Substring(0, copy.IndexOf(vbLf & vbLf))
             If headers.Contains("Cc: ") Then Assert.DoesNotContain("bcc", headers)
+            Assert.Matches("\nDate: \w{3}, \d{1,2} \w{3} \d{4} \d\d:\d\d:\d\d \" & zone & "\n", headers)
         Next
     End Sub
 
@@ -150,6 +152,8 @@ Public Class MailTests
         Assert.Contains("filename=""" & name & """", mail)
         Dim part As String = mail.Substring(mail.IndexOf("Content-Transfer-Encoding: base64"))
         Assert.Contains(vbLf & Convert.ToBase64String(bytes) & vbLf, part)
+        ' The multipart body ends with the closing delimiter.
+        Assert.Matches("\n--\d+_MULTIPART_MIXED--\n", part)
     End Sub
     <Fact>
     Public Sub Settings_and_received_mails_are_in_force_after_a_restart_and_the_timer_receives()
