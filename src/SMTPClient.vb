@@ -116,6 +116,10 @@ Public Class SMTPClient
                     objSteramWriter.WriteLine("MAIL FROM: <" & objMailData.FromAddress & ">" & " BODY=8BITMIME SIZE=" & bBuf.Length)
                     objSteramWriter.Flush()
                     strBuf = objSteramReader.ReadLine()
+                    If Not CheckError(strBuf) Then
+                        RaiseEvent ProgressStatusEvent(Me, strBuf)
+                        Return False
+                    End If
 
                     '送り先のアドレスを送信
                     If i = 1 Then

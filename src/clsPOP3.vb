@@ -75,6 +75,9 @@ Public Class clsPOP3
     Private SReader As System.IO.StreamReader       '通信用リーダー
     Private SWriter As System.IO.StreamWriter       '通信用ライター
 
+    '8ビットのバイトを 1 対 1 で文字に写すエンコーディング
+    Private Shared ReadOnly Latin1 As System.Text.Encoding = System.Text.Encoding.GetEncoding(28591)
+
     '扱うタイムゾーン
     Private tzn() As String = {"JST", "EST", "EDT", "CST", "CDT", "MST", "MDT", "PST", "PDT", "GMT", "GDT"}
 
@@ -125,6 +128,7 @@ Public Class clsPOP3
         Lst = SReader.ReadLine()
         If ErrCheck(Lst) = -1 Then
             Err = POP3ErrorCode.ConnectError
+            Return Err
         End If
 
         mails = New System.Collections.ArrayList
@@ -132,7 +136,7 @@ Public Class clsPOP3
         '複数行のため、複数回メッセージを受信する
         While True
             Lst = SReader.ReadLine()
-            If Lst = "." Then Exit While
+            If Lst Is Nothing OrElse Lst = "." Then Exit While
             mails.Add(Lst)
         End While
 
@@ -251,8 +255,8 @@ Public Class clsPOP3
         '通信バッファサイズを決定
         BStream = New System.IO.BufferedStream(TCP.GetStream, BuffSize)
 
-        '読み込みストリームを作成
-        Me.SReader = New System.IO.StreamReader(BStream, System.Text.Encoding.ASCII, True, BuffSize)
+        '読み込みストリームを作成 (8ビットのバイトはそのまま文字に写し、後で文字コードに従いデコードする)
+        Me.SReader = New System.IO.StreamReader(BStream, Latin1, True, BuffSize)
 
         '書き込みストリームを作成
         Me.SWriter = New System.IO.StreamWriter(BStream)
@@ -261,6 +265,7 @@ Public Class clsPOP3
         Try
             mdResponce = Me.SReader.ReadLine
         Catch ex As Exception
+            sClose()
             Return POP3ErrorCode.ConnectResponceError
         End Try
 
@@ -345,7 +350,7 @@ Public Class clsPOP3
         While Not SReader.Peek.Equals("-1")
             'メッセージは1行ずつ読み込んでいく
             Lst = SReader.ReadLine()
-            If Lst = "." Then
+            If Lst Is Nothing OrElse Lst = "." Then
                 Exit While
             Else
                 MailStgr.Append(Lst + vbCrLf)
@@ -432,7 +437,7 @@ Public Class clsPOP3
         While Not SReader.Peek.Equals("-1")
             'メッセージは1行ずつ読み込んでいく
             Lst = SReader.ReadLine()
-            If Lst = "." Then
+            If Lst Is Nothing OrElse Lst = "." Then
                 Exit While
             Else
                 MailStgr.Append(Lst + vbCrLf)
@@ -493,14 +498,14 @@ Public Class clsPOP3
             Dim MailAbstract As strbMail
 
             '実際のインデクスOpen取得
-            If OpenAccount() = -1 Then Return Nothing
+            If OpenAccount() < 0 Then Return Nothing
 
-            'まだ取得されていない場合
+            'まだ取得されていない場合、またはヘッダー部のみ取得済み(hds あり)の場合
             Dim Ridx As Integer = MNumber(Index).Number
-            If MailStrs(Ridx).POP3Index = -1 Then
+            If MailStrs(Ridx).POP3Index = -1 OrElse MailStrs(Ridx).hds IsNot Nothing Then
 
                 'POP3サーバーに接続
-                Connect()
+                If Connect() < 0 Then Return Nothing
 
                 'メールの全文と、ヘッダーの配列を返す
                 MailAbstract = GetOneMail(Ridx)
@@ -527,14 +532,14 @@ Public Class clsPOP3
             Dim MailAbstract As strbMail
 
             '実際のインデクスOpen取得
-            If OpenAccount() = -1 Then Return Nothing
+            If OpenAccount() < 0 Then Return Nothing
 
             'まだ取得されていない場合
             Dim Ridx As Integer = MNumber(Index).Number
             If MailStrs(Ridx).POP3Index = -1 Then
 
                 'POP3サーバーに接続
-                Connect()
+                If Connect() < 0 Then Return Nothing
 
                 'メールの全文と、ヘッダーの配列を返す
                 MailAbstract = GetOneHeader(Ridx)
@@ -563,10 +568,10 @@ Public Class clsPOP3
         Dim ri As Integer
 
         '実際のIndexOpen取得
-        If OpenAccount() = -1 Then Return POP3ErrorCode.ConnectError
+        If OpenAccount() < 0 Then Return POP3ErrorCode.ConnectError
 
         '接続
-        Connect()
+        If Connect() < 0 Then Return POP3ErrorCode.ConnectError
 
         'メール削除リクエストを発行
         For Each ri In Indexs
@@ -575,7 +580,7 @@ Public Class clsPOP3
             rp = MNumber(ri).Number
 
             'メール削除リクエスト
-            SWriter.WriteLine("dele " & CStr(MailStrs(rp).POP3Index))
+            SWriter.WriteLine("dele " & CStr(rp))
             SWriter.Flush()
             ret = SReader.ReadLine
 
@@ -632,7 +637,7 @@ Public Class clsPOP3
                         resMail.OrgHeaders(seekpoint).Name = ho
                         ReDim resMail.OrgHeaders(seekpoint).Item(0)
                         resMail.OrgHeaders(seekpoint).Item(0) = GetMailHeader(sMail, ho).Trim(" ", vbCr, vbCr, vbLf)
-                        resMail.OrgHeaders(seekpoint).Item(0) = AbstractionByRegEx(resMail.OrgHeaders(seekpoint).Item(0), "<?(.+)>?", 1)
+                        resMail.OrgHeaders(seekpoint).Item(0) = AbstractionByRegEx(resMail.OrgHeaders(seekpoint).Item(0), "<?([^<>\s]+)>?", 1)
                         resMail.MessageID = resMail.OrgHeaders(seekpoint).Item(0)
                     Case "to:"
                         ReDim Preserve resMail.OrgHeaders(seekpoint)
@@ -671,7 +676,7 @@ Public Class clsPOP3
                         End If
                         '複数パートの場合バウンダリを取得する
                         resMail.Boundary = AbstractionByRegEx(resMail.ContentType, "boundary=""([^""]+)""", 1)
-                        resMail.ContentType = AbstractionByRegEx(resMail.ContentType, "([^ ]+);", 1)
+                        resMail.ContentType = AbstractionByRegEx(resMail.ContentType, "([^ ;]+)", 1)
 
                     Case "cc:"
                         ReDim Preserve resMail.OrgHeaders(seekpoint)
@@ -828,7 +833,7 @@ Public Class clsPOP3
                     '文字列として復元
                     Try
                         conv = System.Text.Encoding.GetEncoding("ISO-2022-JP")
-                        sb.Append(conv.GetString(conv.GetBytes(temp4)))
+                        sb.Append(conv.GetString(Latin1.GetBytes(temp4)))
                     Catch ex As Exception
                         sb.Append(temp4)
                     End Try
@@ -844,8 +849,8 @@ Public Class clsPOP3
                 temp2 = strSource.ToUpper.IndexOf("?B?", temp)
 
                 If temp2 < 0 Then
-                    sb.Append(strSource.Substring(did, 2))
-                    did = did + 2
+                    sb.Append(strSource.Substring(temp - 2, 2))
+                    did = temp
                 Else
                     mime = strSource.Substring(temp, temp2 - temp)
                     temp2 = temp2 + 3
@@ -888,7 +893,7 @@ Public Class clsPOP3
 
         Try
 
-            temp = Split(strSource, strDelimiter)
+            temp = SplitAtHeader(strSource, strDelimiter)
             'エラーチェック
             If temp.Length = 1 Then
                 'エラー
@@ -929,6 +934,12 @@ Public Class clsPOP3
         End If
 
     End Function
+    '****************************************
+    '   行頭にあるヘッダー名で分割する（大文字小文字は区別しない）
+    '****************************************
+    Private Shared Function SplitAtHeader(ByVal strSource As String, ByVal strDelimiter As String) As String()
+        Return System.Text.RegularExpressions.Regex.Split(strSource, "(?<=^|\n)" & System.Text.RegularExpressions.Regex.Escape(strDelimiter), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+    End Function
     Private Function GetMailHeaders(ByVal strSource As String, ByVal strDelimiter As String) As String()
         Dim comp As Integer = 0
         Dim temp As String()
@@ -942,7 +953,7 @@ Public Class clsPOP3
         Try
 
             'ヘッダーをスプリットに分解する
-            temp = Split(strSource, strDelimiter)
+            temp = SplitAtHeader(strSource, strDelimiter)
 
             'エラーチェック
             If temp.Length = 1 Then
@@ -1044,7 +1055,7 @@ Public Class clsPOP3
             If aml.Boundary = "" Then
                 '非複数パート
 
-                strSource = conv.GetString(conv.GetBytes(strSource))
+                strSource = conv.GetString(Latin1.GetBytes(strSource))
 
                 If aml.ContentTransferEncoding <> "" Then
                     If aml.ContentTransferEncoding.ToUpper = "BASE64" Then
@@ -1087,7 +1098,7 @@ Public Class clsPOP3
                         End If
 
                         strSource = AbstractionByRegEx(strSource, "\r\n\r\n(.+)", 1)
-                        strSource = conv.GetString(conv.GetBytes(strSource))
+                        strSource = conv.GetString(Latin1.GetBytes(strSource))
 
                         If strTrans <> "" Then
                             Select Case strTrans.ToUpper
@@ -1226,7 +1237,7 @@ Public Class clsPOP3
                             End Try
                         End If
 
-                        strBody = conv.GetString(conv.GetBytes(strBody))
+                        strBody = conv.GetString(Latin1.GetBytes(strBody))
 
                         If strTrans <> "" Then
                             Select Case strTrans.ToUpper

@@ -104,25 +104,35 @@ Public Class MailTests
     <InlineData(True)>
     Public Sub Receive_lists_only_position_mails_and_deletes_them_unless_kept(ByVal keep As Boolean)
         Deliver("plain", "no position here")
-        ' The position mail comes from another mailer, with a Shift-JIS subject.
+        ' Two position mails come from another mailer. The first has a Shift-JIS subject, a
+        ' header ending in "From:" before From, and an 8-bit UTF-8 body. The second has its link
+        ' past the first 20 body lines, and plain text before an encoded word it cannot decode.
         Dim subject As String = Convert.ToBase64String(Text.Encoding.GetEncoding("shift_jis").GetBytes("位置"))
-        Dim sendmail As Process = Process.Start(New ProcessStartInfo("/usr/sbin/sendmail", "-t") With {.UseShellExecute = False, .RedirectStandardInput = True})
-        sendmail.StandardInput.Write("To: " & MailAddr & vbLf & "Subject: =?Shift_JIS?B?" & subject & "?=" & vbLf & vbLf & PositionLink & vbLf)
-        sendmail.StandardInput.Close()
-        sendmail.WaitForExit()
-        WaitForMails(2)
+        Dim filler As String = String.Join(vbLf, Enumerable.Repeat("filler", 25))
+        Dim mails As String() = {"X-From: other@example.jp" & vbLf & "From: " & MailAddr & vbLf & "Subject: =?Shift_JIS?B?" & subject & "?=" & vbLf &
+                                 "Content-Type: text/plain; charset=UTF-8" & vbLf & "Content-Transfer-Encoding: 8bit" & vbLf & vbLf & "ここです" & vbLf & PositionLink,
+                                 "Subject: Re: =?ISO-2022-JP?Q?abc?=" & vbLf & vbLf & filler & vbLf & PositionLink}
+        For i As Integer = 0 To 1
+            Dim sendmail As Process = Process.Start(New ProcessStartInfo("/usr/sbin/sendmail", "-t") With {.UseShellExecute = False, .RedirectStandardInput = True})
+            sendmail.StandardInput.Write("To: " & MailAddr & vbLf & mails(i) & vbLf)
+            sendmail.StandardInput.Close()
+            sendmail.WaitForExit()
+            WaitForMails(i + 2)
+        Next
         Dim d As New Driver
         FirstStart(d, keep) _
          .Answer("frmMain", Sub(f)
                                 Dim m As frmMain = CType(f, frmMain)
                                 m.mnuRecive.PerformClick()
-                                Assert.Equal(1, m.ListView1.Items.Count)
-                                Assert.Equal("位置", m.ListView1.Items(0).SubItems(3).Text)
+                                Assert.Equal(2, m.ListView1.Items.Count)
+                                Assert.Equal({"位置", "Re: =?ISO-2022-JP?Q?abc?="}, {m.ListView1.Items(0).SubItems(3).Text, m.ListView1.Items(1).SubItems(3).Text})
+                                Assert.Equal(MailAddr, m.ListView1.Items(0).SubItems(1).Text)
+                                Assert.Contains("ここです", CType(HozonMail(0), strHozonMail).Body)
                                 m.Close()
                             End Sub)
         d.RunMain()
-        ' Only the listed position mail is deleted on the server.
-        Assert.Equal(If(keep, 2, 1), MailboxMessages().Count)
+        ' Only the listed position mails are deleted on the server.
+        Assert.Equal(If(keep, 3, 1), MailboxMessages().Count)
     End Sub
 
     <Fact>
