@@ -198,6 +198,8 @@ Partial Public Class SetPosition
             ed = txtPosition.Text.IndexOf("N", st)
             f = txtPosition.Text.Substring(st, ed - st)
             ToEnd = txtPosition.Text.IndexOf("&", ed)
+            ' The latitude may be the last parameter, with no "&" after it.
+            If ToEnd < 0 Then ToEnd = txtPosition.Text.Length
             m = txtPosition.Text.Substring(ed + 1, ToEnd - ed - 1)
 
             ' Links are always taken as Tokyo datum, and the radio button is changed to match, so

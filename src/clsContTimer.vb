@@ -6,7 +6,8 @@ Public Class clsContTimer
 	Private tmo As TimerOperationKind
 	''' <summary>
 	''' -1 is the initial state, 0 means disabled and 1 means restored. Repeated Disable calls
-	''' are ignored, so the saved operation is never overwritten with MailNon.
+	''' are ignored, so the saved operation is never overwritten with MailNon. Restore and
+	''' Restore2 act only after a Disable, so a fresh instance never writes its unset operation.
 	''' </summary>
 	Private edflag As Integer = -1
 
@@ -21,7 +22,7 @@ Public Class clsContTimer
 
 	Friend Sub Restore()
 		Select Case Me.edflag
-			Case -1, 0
+			Case 0
 				TimerOperation2 = tmo
 				' Restore2 does the same without resetting AutoTime.
 				AutoTime = Now
@@ -30,7 +31,7 @@ Public Class clsContTimer
 	End Sub
 	Friend Sub Restore2()
 		Select Case Me.edflag
-			Case -1, 0
+			Case 0
 				TimerOperation2 = tmo
 				Me.edflag = 1
 		End Select

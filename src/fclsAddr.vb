@@ -25,6 +25,7 @@ Partial Public Class fclsAddr
 
         ' A cancelled dialog adds nothing.
         If mFrm.CancelFlag Then
+            mFrm.Dispose()
             mFrm = Nothing
             Exit Sub
         End If
@@ -32,6 +33,7 @@ Partial Public Class fclsAddr
         addr.MailAddress = mFrm.MailAddress
         addr.AddName = mFrm.AddName
         addr.TelNum = mFrm.TelNum
+        mFrm.Dispose()
         AddressBook.Add(addr)
 
         '表示更新
@@ -103,8 +105,8 @@ Partial Public Class fclsAddr
             Dim tmpBuf As String
             Dim lengths() As Integer
 
-            'ヘッター行スキップ
-            LineInput(mCH)
+            'ヘッター行スキップ (空のファイルには何もない)
+            If Not EOF(mCH) Then LineInput(mCH)
 
             Do While EOF(mCH) = False
                 tmpBuf = LineInput(mCH)

@@ -168,7 +168,9 @@ Partial Class frmMain
         ' 取得した値を登録
         AccountsInfo(key) = oClsAccount.Account
         Account = oClsAccount.Account
-        Mail.Account = Account
+        ' Mail is unset when the first-run account was cancelled; the account is used from the
+        ' next start.
+        If Mail IsNot Nothing Then Mail.Account = Account
 
         ' Objectの破棄
         oClsAccount = Nothing
@@ -614,8 +616,8 @@ Partial Class frmMain
                     Try
                         Dim mystate As Process = System.Diagnostics.Process.Start("""" & MapTmpFile & """")
                         ' Blocks this form for at most 20 seconds while the map program handles
-                        ' the file.
-                        mystate.WaitForExit(20000)
+                        ' the file. A program already running gives no new process to wait for.
+                        If mystate IsNot Nothing Then mystate.WaitForExit(20000)
 
 
                     Catch exp As Exception

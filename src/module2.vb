@@ -315,7 +315,7 @@ Module Module2
 
         addrs = ma.Split(New Char() {","c})
         For Each addr In addrs
-            If OneMailAddressCheck(addr) = False Then
+            If OneMailAddressCheck(addr.Trim) = False Then
                 MsgBox(addr & vbCrLf & "宛先アドレスが正しくありません。" & vbCrLf & _
                 "正しいアドレスを記入してください。")
                 Return False
@@ -337,7 +337,7 @@ Module Module2
 
         addrs = ma.Split(New Char() {","c})
         For Each addr In addrs
-            If OneMailAddressCheck(addr) = False Then
+            If OneMailAddressCheck(addr.Trim) = False Then
                 MsgBox(addr & vbCrLf & msg & "アドレスが正しくありません。" & vbCrLf & _
                 "正しいアドレスを記入してください。")
                 Return False

@@ -63,6 +63,8 @@ Public Class AddressTests
         Dim good As String = Path.Combine(Folder, "in.csv")
         Dim bad As String = Path.Combine(Folder, "bad.csv")
         Dim exported As String = Path.Combine(Folder, "out.csv")
+        Dim empty As String = Path.Combine(Folder, "empty.csv")
+        File.WriteAllText(empty, "")
         File.WriteAllLines(good, {header, entries(0), entries(1)}, Text.Encoding.Default)
         File.WriteAllLines(bad, {header, "c@example.jp,Cさん,03", "short,line"}, Text.Encoding.Default)
         Dim d As New Driver
@@ -81,6 +83,13 @@ Public Class AddressTests
          .Message() _
          .Answer("fclsAddr", Sub(f)
                                  Assert.Equal({"1 c@example.jp"}, Rows(f))
+                                 CType(f, fclsAddr).mnuGet.PerformClick()
+                             End Sub) _
+         .Message(DialogResult.Yes) _
+         .Answer("DialogForm", Sub(f) ChooseFile(f, empty)) _
+         .Answer("fclsAddr", Sub(f)
+                                 ' An empty file imports no entries.
+                                 Assert.Empty(Rows(f))
                                  f.Close()
                              End Sub) _
          .Answer("frmMain", Sub(f) f.Close())

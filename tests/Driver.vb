@@ -127,6 +127,7 @@ Public MustInherit Class ProgramTest
         Account = New strAccount
         HozonMail = Nothing
         AddressBook = Nothing
+        Mail = Nothing
         File.WriteAllText(Mailbox, "")
         ' Mono's file dialog opens on the desktop folder and complains when there is none.
         Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))

@@ -12,7 +12,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub Accepting_opens_the_main_window_and_a_cancelled_account_leaves_mail_disabled()
+    Public Sub Accepting_opens_the_main_window_and_a_cancelled_account_leaves_mail_disabled_until_set()
         Dim d As New Driver
         d.Answer("fclsCaution", Sub(f) Ctl(Of Button)(f, "cmdAccept").PerformClick()) _
          .Answer("fclsAccount", Sub(f) Ctl(Of Button)(f, "cmdCANCEL").PerformClick()) _
@@ -20,11 +20,15 @@ Public Class StartTests
                                 Dim m As frmMain = CType(f, frmMain)
                                 Assert.False(m.ToolBar1.Buttons(0).Enabled Or m.ToolBar1.Buttons(1).Enabled)
                                 Assert.False(m.mnuSend.Enabled Or m.mnuRecive.Enabled)
-                                m.Close()
-                            End Sub)
+                                Assert.False(File.Exists("acc"))
+                                m.mnuSet.PerformClick()
+                            End Sub) _
+         .Answer("fclsAccount", Sub(f) FillAccount(f, True)) _
+         .Answer("frmMain", Sub(f) f.Close())
         d.RunMain()
         Assert.Contains("Accept=OK", File.ReadAllText(CfgFile))
-        Assert.False(File.Exists("acc"))
+        ' The account set from the menu is stored for the next start.
+        Assert.Equal(MailUser, New clsAccount("acc").Accounts(0).UserName)
     End Sub
 
     <Fact>
