@@ -135,7 +135,7 @@ Public Class SMTPClient
                             '送り先の追加アドレスリストを送信
                             Dim strCC As String
                             For Each strCC In objMailData.CCAddress
-                                objSteramWriter.WriteLine("RCPT TO: <" & strCC & ">")
+                                objSteramWriter.WriteLine("RCPT TO: <" & Trim(strCC) & ">")
                                 objSteramWriter.Flush()
                                 strBuf = objSteramReader.ReadLine()
                                 If Not CheckError(strBuf) Then
@@ -148,7 +148,7 @@ Public Class SMTPClient
                         ' Message i for i of 2 or more goes to blind-copy entry i - 2, so message
                         ' 2 uses BCCAddress(0). Each blind copy gets its own message, so no
                         ' blind-copy address is sent with another.
-                        objSteramWriter.WriteLine("RCPT TO: <" & objMailData.BCCAddress(i - 2) & ">")
+                        objSteramWriter.WriteLine("RCPT TO: <" & Trim(objMailData.BCCAddress(i - 2)) & ">")
                         objSteramWriter.Flush()
                         strBuf = objSteramReader.ReadLine()
                         If Not CheckError(strBuf) Then

@@ -58,6 +58,7 @@ Module mEncDec
         Try
             cs.CopyTo(SW)
             SW.Flush()
+            cs.Close()
         Finally
             SW.Close()
             msIn.Close()
