@@ -675,7 +675,7 @@ Public Class clsPOP3
                             resMail.CharSet = nwstr.Trim(Chr(&H22))
                         End If
                         '複数パートの場合バウンダリを取得する
-                        resMail.Boundary = AbstractionByRegEx(resMail.ContentType, "boundary=""([^""]+)""", 1)
+                        resMail.Boundary = AbstractionByRegEx(resMail.ContentType, "boundary=""?([^"";\r\n]+)", 1)
                         resMail.ContentType = AbstractionByRegEx(resMail.ContentType, "([^ ;]+)", 1)
 
                     Case "cc:"
