@@ -573,7 +573,7 @@ Public Class LocalMailData
         Try
             ' Only the text after the first line that starts with strDelimiter is read, and the
             ' match ignores case.
-            Dim s() As String = System.Text.RegularExpressions.Regex.Split(strSource, "(?<=^|\n)" & System.Text.RegularExpressions.Regex.Escape(strDelimiter), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim s() As String = clsPOP3.SplitAtHeader(strSource, strDelimiter)
             ' When the delimiter does not occur, the result is "".
             If s.Length = 1 Then
                 sbTemp.Append("")

@@ -937,7 +937,7 @@ Public Class clsPOP3
     '****************************************
     '   行頭にあるヘッダー名で分割する（大文字小文字は区別しない）
     '****************************************
-    Private Shared Function SplitAtHeader(ByVal strSource As String, ByVal strDelimiter As String) As String()
+    Friend Shared Function SplitAtHeader(ByVal strSource As String, ByVal strDelimiter As String) As String()
         Return System.Text.RegularExpressions.Regex.Split(strSource, "(?<=^|\n)" & System.Text.RegularExpressions.Regex.Escape(strDelimiter), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
     End Function
     Private Function GetMailHeaders(ByVal strSource As String, ByVal strDelimiter As String) As String()
