@@ -42,7 +42,7 @@ Public Class clsAccount
 			Dim fNum As Integer = FreeFile()
 			FileOpen(FileNumber:=fNum, FileName:=accFileName, Mode:=OpenMode.Input, Access:=OpenAccess.Read, Share:=OpenShare.Shared)
 			If LineInput(FileNumber:=fNum) <> "// Account File" Then
-				FileClose(New Integer() {fNum})
+				FileClose(fNum)
 				tempFileName = IO.Path.GetTempFileName
 				DecryptFile(accFileName, tempFileName, EncKey)
 				fNum = FreeFile()
@@ -87,7 +87,7 @@ Public Class clsAccount
 					End Select
 				End If
 			Loop
-			FileClose(New Integer() {fNum})
+			FileClose(fNum)
 
 			If tempFileName <> "" Then
 				Dim finf As New FileInfo(tempFileName)
@@ -137,7 +137,7 @@ Public Class clsAccount
 				End Select
 			Next
 		Next
-		FileClose(New Integer() {wNum})
+		FileClose(wNum)
 
 		If EncFlag Then
 			EncryptFile(tempFileName, accFileName, EncKey)

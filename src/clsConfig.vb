@@ -33,7 +33,7 @@ Public Class clsConfig
 			Dim fNum As Integer = FreeFile()
 			FileOpen(FileNumber:=fNum, FileName:=cfgFileName, Mode:=OpenMode.Output, Access:=OpenAccess.Write)
 			PrintLine(fNum, "// WpOp Config File")
-			FileClose(New Integer() {fNum})
+			FileClose(fNum)
 		End If
 		agm = ArgmentName
 	End Sub
@@ -81,7 +81,7 @@ Public Class clsConfig
 						While Not EOF(fNum)
 							Dim strs() As String, buf2 As String = LineInput(fNum)
 							If buf2.StartsWith("[") Then
-								FileClose(New Integer() {fNum})
+								FileClose(fNum)
 								Return ret
 							Else
 								strs = buf2.Split(New Char() {"="c}, 2)
@@ -97,7 +97,7 @@ Public Class clsConfig
 				End If
 			End If
 		End While
-		FileClose(New Integer() {fNum})
+		FileClose(fNum)
 		Return ret
 	End Function
 	''' <summary>
@@ -124,13 +124,13 @@ Public Class clsConfig
 						While Not EOF(fNum)
 							Dim strs() As String, buf2 As String = LineInput(fNum)
 							If buf2.StartsWith("[") Then
-								FileClose(New Integer() {fNum})
+								FileClose(fNum)
 								Return ""
 							Else
 								strs = buf2.Split(New Char() {"="c}, 2)
 								If strs.Length >= 2 Then
 									If strs(0).Trim.ToLower = ParamItem.ToLower Then
-										FileClose(New Integer() {fNum})
+										FileClose(fNum)
 										Return strs(1).Trim
 									End If
 								End If
@@ -140,7 +140,7 @@ Public Class clsConfig
 				End If
 			End If
 		End While
-		FileClose(New Integer() {fNum})
+		FileClose(fNum)
 		Return ""
 	End Function
 	Private Sub PutCfg(ByVal cfg As strCfg)
@@ -154,7 +154,7 @@ Public Class clsConfig
 		While Not EOF(fNum)
 			txts.Add(LineInput(fNum))
 		End While
-		FileClose(New Integer() {fNum})
+		FileClose(fNum)
 
 		Dim fp As Integer = 0
 		Dim i As Integer
@@ -193,7 +193,7 @@ Public Class clsConfig
 		For i = 0 To cfg.Parameter.Length - 1
 			PrintLine(fNum, (cfg.Parameter(i).item & " = " & cfg.Parameter(i).value))
 		Next
-		FileClose(New Integer() {fNum})
+		FileClose(fNum)
 	End Sub
 
 	''' <summary>
@@ -212,7 +212,7 @@ Public Class clsConfig
 		While Not EOF(fNum)
 			txts.Add(LineInput(fNum))
 		End While
-		FileClose(New Integer() {fNum})
+		FileClose(fNum)
 
 		fNum = FreeFile()
 		' Opening for Output empties the file, so every line must already be held in txts.
@@ -267,7 +267,7 @@ Public Class clsConfig
 			PrintLine(fNum, "[" & cfgParam & "]")
 			PrintLine(fNum, cfgItem & "=" & cfgValue)
 		End If
-		FileClose(New Integer() {fNum})
+		FileClose(fNum)
 	End Sub
 
 

@@ -103,7 +103,6 @@ Partial Public Class fclsAddr
             Dim addr As strAddBook
             Dim arrBuff() As String
             Dim tmpBuf As String
-            Dim lengths() As Integer
 
             'ヘッター行スキップ (空のファイルには何もない)
             If Not EOF(mCH) Then LineInput(mCH)
@@ -126,9 +125,7 @@ Partial Public Class fclsAddr
                 AddressBook.Add(addr)
             Loop
 
-            ReDim lengths(0)
-            lengths(0) = mCH
-            FileClose(lengths)
+            FileClose(mCH)
 
             Me.ListView1.Items.Clear()
             subDispList()
@@ -167,9 +164,7 @@ Partial Public Class fclsAddr
                 PrintLine(mCH, Join(mWrite, ","))
             Next
 
-            Dim lengths(0) As Integer
-            lengths(0) = mCH
-            FileClose(lengths)
+            FileClose(mCH)
         End If
     End Sub
 
@@ -221,9 +216,7 @@ Partial Public Class fclsAddr
             PrintLine(mCH, Join(mWrite, ","))
         Next
 
-        Dim lengths(0) As Integer
-        lengths(0) = mCH
-        FileClose(lengths)
+        FileClose(mCH)
     End Sub
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
