@@ -75,15 +75,15 @@ Public Class clsAccount
 					' TemplateFile, LogFile and LogEnabled have no Case here, so they are read
 					' and dropped.
 					Select Case CType(i, Param)
-						Case mmap.clsAccount.Param.UserName : accs(AccNum).UserName = strs(1).Trim
-						Case mmap.clsAccount.Param.Password : accs(AccNum).Password = strs(1).Trim
-						Case mmap.clsAccount.Param.MailAddress : accs(AccNum).MailAddress = strs(1).Trim
-						Case mmap.clsAccount.Param.POP3 : accs(AccNum).POP3 = strs(1).Trim
-						Case mmap.clsAccount.Param.SMTP : accs(AccNum).SMTP = strs(1).Trim
+						Case Param.UserName : accs(AccNum).UserName = strs(1).Trim
+						Case Param.Password : accs(AccNum).Password = strs(1).Trim
+						Case Param.MailAddress : accs(AccNum).MailAddress = strs(1).Trim
+						Case Param.POP3 : accs(AccNum).POP3 = strs(1).Trim
+						Case Param.SMTP : accs(AccNum).SMTP = strs(1).Trim
 
 						' CBool reads the "True" or "False" that Close writes.
-						Case mmap.clsAccount.Param.MailDeposit : accs(AccNum).MailDeposit = CBool(strs(1).Trim)
-						Case mmap.clsAccount.Param.SendAfterRecive : accs(AccNum).SendAfterRecive = CBool(strs(1).Trim)
+						Case Param.MailDeposit : accs(AccNum).MailDeposit = CBool(strs(1).Trim)
+						Case Param.SendAfterRecive : accs(AccNum).SendAfterRecive = CBool(strs(1).Trim)
 					End Select
 				End If
 			Loop
@@ -118,20 +118,20 @@ Public Class clsAccount
 				' Only seven of the ten names have a Case, so TemplateFile, LogFile and
 				' LogEnabled are never written.
 				Select Case CType(i, Param)
-					Case mmap.clsAccount.Param.UserName : _
+					Case Param.UserName : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).UserName)
-					Case mmap.clsAccount.Param.Password : _
+					Case Param.Password : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).Password)
-					Case mmap.clsAccount.Param.MailAddress : _
+					Case Param.MailAddress : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).MailAddress)
-					Case mmap.clsAccount.Param.POP3 : _
+					Case Param.POP3 : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).POP3)
-					Case mmap.clsAccount.Param.SMTP : _
+					Case Param.SMTP : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).SMTP)
 
-					Case mmap.clsAccount.Param.MailDeposit : _
+					Case Param.MailDeposit : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).MailDeposit.ToString)
-					Case mmap.clsAccount.Param.SendAfterRecive : _
+					Case Param.SendAfterRecive : _
 					 PrintLine(wNum, ParamName(i) & "=" & accs(cnt).SendAfterRecive.ToString)
 
 				End Select
@@ -149,8 +149,6 @@ Public Class clsAccount
 			Kill(tempFileName)
 		End If
 		accs = Nothing
-
-		accs = Nothing
 	End Sub
 
 	Friend ReadOnly Property Accounts() As strAccount()
@@ -165,13 +163,13 @@ Public Class clsAccount
 	''' </summary>
 	Default Friend Property Account(ByVal Title As String) As strAccount
 		Get
-			If accs Is Nothing Then Return (New strAccount)
+			If accs Is Nothing Then Return New strAccount
 			For Each buf As strAccount In accs
 				If buf.Title = Title Then
 					Return buf
 				End If
 			Next
-			Return (New strAccount)
+			Return New strAccount
 		End Get
 		Set(ByVal Value As strAccount)
 			If accs Is Nothing Then
