@@ -171,15 +171,15 @@ Public Class MailAttachmentCollection
     End Property
 
     Public Sub Add(ByVal objMailAttachment As MailAttachment)
-        list.Add(objMailAttachment)
+        List.Add(objMailAttachment)
     End Sub
 
     Public Sub Insert(ByVal intIndex As Integer, ByVal objMailAttachment As MailAttachment)
-        list.Insert(intIndex, objMailAttachment)
+        List.Insert(intIndex, objMailAttachment)
     End Sub
 
     Public Sub Remove(ByVal objMailAttachment As MailAttachment)
-        list.Remove(objMailAttachment)
+        List.Remove(objMailAttachment)
     End Sub
 
     Public Sub CopyTo(ByVal objArray() As MailAttachment, ByVal intIndex As Int32)

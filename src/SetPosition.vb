@@ -100,12 +100,12 @@ Partial Public Class SetPosition
             End If
         End If
 
-        If ACCOUNT.SendAfterRecive Then
+        If Account.SendAfterRecive Then
             '必要であれば受信してから送信する
-            MAIL.DisConnect()
-            MAIL.Connect()
-            Dim TempCount = MAIL.Count()
-            MAIL.DisConnect()
+            Mail.DisConnect()
+            Mail.Connect()
+            Dim TempCount = Mail.Count()
+            Mail.DisConnect()
         End If
 
         Dim objMailMessage As LocalMailData = MailData1.MailMessage

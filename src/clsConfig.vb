@@ -25,7 +25,7 @@ Public Class clsConfig
 		' C:\app\mail.exe gives C:\app\mail.cfg.
 		Dim ePos As Integer = Assembly.GetExecutingAssembly.Location.LastIndexOf("."c)
 		Me.cfgFileName = Assembly.GetExecutingAssembly.Location.Substring(0, ePos) & ".cfg"
-		Dim Info As New Io.FileInfo(cfgFileName)
+		Dim Info As New IO.FileInfo(cfgFileName)
 
 		' A one-line file is created up front so that later reads, which open the file for
 		' Input, find it present.

@@ -62,13 +62,13 @@ Partial Class frmMain
 
         '' ボタン
         btm = New ArrayList
-        Dim ct As Object
+        Dim ct As ToolBarButton
         For Each ct In ToolBar1.Buttons
             ' The saved states are pushed in a fixed order: every toolbar button, then File,
             ' Tools, Edit, Mail, then the list. subAllRestore reads them back in the same order,
             ' so both methods must change together.
-            btm.Add(ct.enabled)
-            ct.enabled = False
+            btm.Add(ct.Enabled)
+            ct.Enabled = False
         Next
 
         '' メニューバー
@@ -96,11 +96,11 @@ Partial Class frmMain
 
         ' ボタン
         Dim ct As Integer = 0
-        Dim ob As Object
+        Dim ob As ToolBarButton
         For Each ob In ToolBar1.Buttons
             ' With the four toolbar entries, items 0 to 3 are the buttons, 4 is File, 5 Tools, 6
             ' Edit, 7 Mail and 8 the list.
-            ob.enabled = btm(ct)
+            ob.Enabled = btm(ct)
             ct = ct + 1
         Next
 
