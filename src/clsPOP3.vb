@@ -1328,7 +1328,7 @@ Public Class clsPOP3
         kh = 0
 
         stm = strMailDate
-        tmzn = 900
+        tmzn = LocalTimeOffset
         Dim tempSplit() As String = stm.Split(","c)
         If tempSplit.Length > 1 Then
             stm = tempSplit(1)

@@ -71,8 +71,8 @@ Partial Public Class fclsAddr
     End Sub
     Private Sub subInPort()
         If AddressBook.Count > 0 Then
-            ' Any answer other than Yes (6) leaves the current list untouched.
-            If MsgBox("アドレス帳のインポートを実行すると、現在の内容がなくなりますがよろしいですか？", MsgBoxStyle.YesNo) <> 6 Then Exit Sub
+            ' Any answer other than Yes leaves the current list untouched.
+            If MsgBox("アドレス帳のインポートを実行すると、現在の内容がなくなりますがよろしいですか？", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
         End If
 
         Dim cnf As New clsConfig("AddressBook")
@@ -188,7 +188,7 @@ Partial Public Class fclsAddr
         End If
         ' Rebuilding the list drops the selection, so delete stays disabled until a row is
         ' selected again.
-        Me.ToolBar1.Buttons(1).Enabled = False
+        Me.ToolBar1.Buttons(btn.Delete).Enabled = False
         Me.mnuDel.Enabled = False
     End Sub
 
@@ -221,10 +221,10 @@ Partial Public Class fclsAddr
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
         If Me.ListView1.SelectedItems.Count > 0 Then
-            Me.ToolBar1.Buttons(1).Enabled = True
+            Me.ToolBar1.Buttons(btn.Delete).Enabled = True
             Me.mnuDel.Enabled = True
         Else
-            Me.ToolBar1.Buttons(1).Enabled = False
+            Me.ToolBar1.Buttons(btn.Delete).Enabled = False
             Me.mnuDel.Enabled = False
         End If
     End Sub

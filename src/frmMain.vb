@@ -232,9 +232,9 @@ Partial Class frmMain
         EncFlag = True
         EncKey = "hiwosvj"
         Me.AbsoluteCloseFlag = False
-        Me.ToolBar1.Buttons.Item(3).Enabled = False
-        Me.ToolBar1.Buttons.Item(0).Enabled = False
-        Me.ToolBar1.Buttons.Item(1).Enabled = False
+        Me.ToolBar1.Buttons.Item(btn.DelMail).Enabled = False
+        Me.ToolBar1.Buttons.Item(btn.MailCheck).Enabled = False
+        Me.ToolBar1.Buttons.Item(btn.MailSend).Enabled = False
         mnuDel.Enabled = False
         mnuSend.Enabled = False
         mnuRecive.Enabled = False
@@ -346,8 +346,8 @@ Partial Class frmMain
 
 
         ' 使用可処理
-        Me.ToolBar1.Buttons.Item(0).Enabled = True
-        Me.ToolBar1.Buttons.Item(1).Enabled = True
+        Me.ToolBar1.Buttons.Item(btn.MailCheck).Enabled = True
+        Me.ToolBar1.Buttons.Item(btn.MailSend).Enabled = True
         Me.mnuSend.Enabled = True
         Me.mnuRecive.Enabled = True
 
@@ -757,14 +757,13 @@ Partial Class frmMain
     ''' <remarks></remarks>
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
         If ListView1.SelectedItems.Count > 0 Then
-            ' Toolbar item 3 is the delete button.
-            Me.ToolBar1.Buttons.Item(3).Enabled = True
+            Me.ToolBar1.Buttons.Item(btn.DelMail).Enabled = True
             mnuDel.Enabled = True
             cmnuDel.Enabled = True
             cmnuDisp.Enabled = True
             cmnuMAPDisp.Enabled = True
         Else
-            Me.ToolBar1.Buttons.Item(3).Enabled = False
+            Me.ToolBar1.Buttons.Item(btn.DelMail).Enabled = False
             mnuDel.Enabled = False
             cmnuDel.Enabled = False
             cmnuDisp.Enabled = False

@@ -75,7 +75,7 @@ Module Module1
         Dim Zahyou As strZahyou
     End Structure
 
-    Friend Const LocatTimeOffset As Integer = 900
+    Friend Const LocalTimeOffset As Integer = 900
 
     Friend MapTmpFile As String
 
