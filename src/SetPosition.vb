@@ -144,7 +144,7 @@ Partial Public Class SetPosition
         If rbTOKYO.Checked = True Then
             MapKind = eMAPKind.Tokyo
         Else
-            MapKind = eMAPKind.Wgs87
+            MapKind = eMAPKind.Wgs84
         End If
 
 
@@ -259,9 +259,9 @@ Partial Public Class SetPosition
             MapKind = eMAPKind.Tokyo
         End If
 
-        ' With Tokyo selected, the parsed text is shown unchanged. Only Wgs87 goes through ConvWT,
+        ' With Tokyo selected, the parsed text is shown unchanged. Only Wgs84 goes through ConvWT,
         ' with latitude first.
-        If MapKind = eMAPKind.Wgs87 Then
+        If MapKind = eMAPKind.Wgs84 Then
             ' 世界測地系への変換
             Dim zahyou As strZahyou
 

@@ -118,10 +118,10 @@ Public Class clsMail
                 hdr.sReturnPath = strMail.ReturnPath.Trim()
             End If
 
-            If strMail.FormAddress = "" Then
+            If strMail.FromAddress = "" Then
                 hdr.sFrom = ""
             Else
-                hdr.sFrom = strMail.FormAddress.Trim()
+                hdr.sFrom = strMail.FromAddress.Trim()
             End If
 
             If strMail.Subject = "" Then

@@ -19,7 +19,7 @@ Public Class clsPOP3
         Dim ReturnPath As String                  '返信先アドレス
         Dim Received() As String
         Dim MessageID As String                   'MessageID
-        Dim FormAddress As String                 '差出人アドレス
+        Dim FromAddress As String                 '差出人アドレス
         Dim Subject As String                     'メール題名
         Dim ToAddress As String                   '送り先アドレス
         Dim CCAddress() As String                 'CCアドレス
@@ -650,7 +650,7 @@ Public Class clsPOP3
                         resMail.OrgHeaders(seekpoint).Name = ho
                         ReDim resMail.OrgHeaders(seekpoint).Item(0)
                         resMail.OrgHeaders(seekpoint).Item(0) = DecodeFromSomthing(GetMailHeader(sMail, ho)).Trim(" ", vbCr, vbCr, vbLf)
-                        resMail.FormAddress = resMail.OrgHeaders(seekpoint).Item(0)
+                        resMail.FromAddress = resMail.OrgHeaders(seekpoint).Item(0)
                     Case "date:"
                         ReDim Preserve resMail.OrgHeaders(seekpoint)
                         resMail.OrgHeaders(seekpoint).Name = ho

@@ -17,7 +17,7 @@ Partial Public Class fclsAccount
     ''' <summary>
     ''' Restores the map choice and the auto-receive interval from config when the dialog opens.
     ''' </summary>
-    Private Sub fclsNewAccount_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub fclsAccount_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim MapSel As String
         Dim ReciceSel As String
         Dim index As Integer

@@ -212,17 +212,17 @@ Partial Class frmMain
         Agree = False
         Dim oConfig As New clsConfig("Programs")
         If Not oConfig.Item("Accept") = "OK" Then
-            Dim ooClsCaution As New fclsCaution
+            Dim oClsCaution As New fclsCaution
             ' 使用許諾画面
-            ooClsCaution.ShowDialog()
-            If ooClsCaution.accept Then
+            oClsCaution.ShowDialog()
+            If oClsCaution.accept Then
                 oConfig.Item("Accept") = "OK"
             Else
                 ' Closed after Load returns: the run loop is still showing this form.
                 Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
                 Return
             End If
-            ooClsCaution = Nothing
+            oClsCaution = Nothing
         End If
         Agree = True
 
@@ -583,7 +583,7 @@ Partial Class frmMain
                     End Try
 
                 Case 1
-                    ' MapFun
+                    ' MapFan
                     Dim sPstr As String = "http://www.mapfan.com/index.cgi?MAP=E" & toukei & "N" & hokui & "&ZM=7"
                     Try
                         System.Diagnostics.Process.Start(sPstr)

@@ -92,15 +92,15 @@ Module Module2
     ''' The arrays are degrees, minutes, seconds and hundredths of a second. The string overload
     ''' repeats this arithmetic, so change both together.
     ''' </summary>
-    Public Function ConvWT(ByVal wgs87N() As Integer, ByVal wgs87E() As Integer) As strZahyou
+    Public Function ConvWT(ByVal wgs84N() As Integer, ByVal wgs84E() As Integer) As strZahyou
         Dim igpsE_1, igpsN_1 As Double
         Dim gpsN_1 As Double
         Dim gpsE_1 As Double
 
         ' Total hundredths of a second divided by 360000 per degree gives degrees as a Double.
         ' Example: 35, 39, 29, 16 is 12836916 / 360000 = 35.6581.
-        gpsN_1 = (wgs87N(0) * 60 * 60 * 100 + wgs87N(1) * 60 * 100 + wgs87N(2) * 100 + wgs87N(3)) / 360000
-        gpsE_1 = (wgs87E(0) * 60 * 60 * 100 + wgs87E(1) * 60 * 100 + wgs87E(2) * 100 + wgs87E(3)) / 360000
+        gpsN_1 = (wgs84N(0) * 60 * 60 * 100 + wgs84N(1) * 60 * 100 + wgs84N(2) * 100 + wgs84N(3)) / 360000
+        gpsE_1 = (wgs84E(0) * 60 * 60 * 100 + wgs84E(1) * 60 * 100 + wgs84E(2) * 100 + wgs84E(3)) / 360000
 
         '(度)=(秒)/3600, 1度=1/360000秒
         '微分多項式
@@ -137,15 +137,15 @@ Module Module2
     ''' This parses "d.m.s.h" strings with the same rules as TextMap2Zahyou, but the first argument
     ''' becomes N without crossing.
     ''' </summary>
-    Public Function ConvWT(ByVal swgs87N As String, ByVal swgs87E As String) As strZahyou
+    Public Function ConvWT(ByVal swgs84N As String, ByVal swgs84E As String) As strZahyou
         Dim astr_N() As String
         Dim astr_E() As String
         Dim i_N(3) As Integer
         Dim i_E(3) As Integer
         Dim i As Integer
 
-        astr_N = swgs87N.Split(New Char() {"."c})
-        astr_E = swgs87E.Split(New Char() {"."c})
+        astr_N = swgs84N.Split(New Char() {"."c})
+        astr_E = swgs84E.Split(New Char() {"."c})
 
         For i = 0 To 3
             i_N(i) = CInt(astr_N(i))
@@ -215,7 +215,7 @@ Module Module2
 
         strZ.hokui = strZ.N(0).ToString & "." & strZ.N(1).ToString & "." & strZ.N(2).ToString & "." & strZ.N(3).ToString
         strZ.toukei = strZ.E(0).ToString & "." & strZ.E(1).ToString & "." & strZ.E(2).ToString & "." & strZ.E(3).ToString
-        strZ.KMap = eMAPKind.Wgs87
+        strZ.KMap = eMAPKind.Wgs84
         Return strZ
 
     End Function
@@ -350,12 +350,12 @@ Module Module2
 
     Public Enum eMAPKind
         Tokyo = 0
-        Wgs87 = 1
+        Wgs84 = 1
     End Enum
 
     Public Structure strMAP
         Dim Tokyo As strZahyou
-        Dim Wgs87 As strZahyou
+        Dim Wgs84 As strZahyou
     End Structure
 
     ''' <summary>
