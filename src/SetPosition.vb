@@ -149,8 +149,8 @@ Partial Public Class SetPosition
 
 
         If txtPosition.Text.IndexOf("東経") > -1 Then
-            Const keizyou As Integer = 2
-            Const renji As Integer = 1
+            Const MarkLength As Integer = 2
+            Const UnitLength As Integer = 1
 
             Dim st As Integer
             Dim ed As Integer
@@ -163,38 +163,38 @@ Partial Public Class SetPosition
             Dim ToukeI2 As String
             Dim ToukeI3 As String
 
-            st = txtPosition.Text.IndexOf("北緯") + keizyou
-            ed = txtPosition.Text.IndexOf("度", st) + renji
-            HokuI1 = txtPosition.Text.Substring(st, ed - st - renji)
+            st = txtPosition.Text.IndexOf("北緯") + MarkLength
+            ed = txtPosition.Text.IndexOf("度", st) + UnitLength
+            HokuI1 = txtPosition.Text.Substring(st, ed - st - UnitLength)
 
-            igo = txtPosition.Text.IndexOf("分", ed) + renji
-            HokuI2 = txtPosition.Text.Substring(ed, igo - ed - renji)
+            igo = txtPosition.Text.IndexOf("分", ed) + UnitLength
+            HokuI2 = txtPosition.Text.Substring(ed, igo - ed - UnitLength)
 
-            ToEnd = txtPosition.Text.IndexOf("秒", igo) + renji
-            HokuI3 = txtPosition.Text.Substring(igo, ToEnd - igo - renji)
+            ToEnd = txtPosition.Text.IndexOf("秒", igo) + UnitLength
+            HokuI3 = txtPosition.Text.Substring(igo, ToEnd - igo - UnitLength)
 
             m = HokuI1 & "." & HokuI2 & "." & HokuI3
 
-            st = txtPosition.Text.IndexOf("東経") + keizyou
-            ed = txtPosition.Text.IndexOf("度", st) + renji
-            ToukeI1 = txtPosition.Text.Substring(st, ed - st - renji)
+            st = txtPosition.Text.IndexOf("東経") + MarkLength
+            ed = txtPosition.Text.IndexOf("度", st) + UnitLength
+            ToukeI1 = txtPosition.Text.Substring(st, ed - st - UnitLength)
 
-            igo = txtPosition.Text.IndexOf("分", ed) + renji
-            ToukeI2 = txtPosition.Text.Substring(ed, igo - ed - renji)
+            igo = txtPosition.Text.IndexOf("分", ed) + UnitLength
+            ToukeI2 = txtPosition.Text.Substring(ed, igo - ed - UnitLength)
 
-            ToEnd = txtPosition.Text.IndexOf("秒", igo) + renji
-            ToukeI3 = txtPosition.Text.Substring(igo, ToEnd - igo - renji)
+            ToEnd = txtPosition.Text.IndexOf("秒", igo) + UnitLength
+            ToukeI3 = txtPosition.Text.Substring(igo, ToEnd - igo - UnitLength)
 
             f = ToukeI1 & "." & ToukeI2 & "." & ToukeI3
 
             mapfan = False
         ElseIf txtPosition.Text.IndexOf("mapfan.com") > -1 Then
-            Const keizyou As Integer = 5
+            Const MarkLength As Integer = 5
             Dim st As Integer
             Dim ed As Integer
             Dim ToEnd As Integer
 
-            st = txtPosition.Text.IndexOf("MAP=E") + keizyou
+            st = txtPosition.Text.IndexOf("MAP=E") + MarkLength
             ed = txtPosition.Text.IndexOf("N", st)
             f = txtPosition.Text.Substring(st, ed - st)
             ToEnd = txtPosition.Text.IndexOf("&", ed)
@@ -208,8 +208,8 @@ Partial Public Class SetPosition
             rbTOKYO.Checked = True
             mapfan = True
         ElseIf txtPosition.Text.IndexOf("E") > -1 Then
-            Const keizyou As Integer = 1
-            Const renji As Integer = 1
+            Const MarkLength As Integer = 1
+            Const UnitLength As Integer = 1
 
             Dim st As Integer
             Dim ed As Integer
@@ -224,28 +224,28 @@ Partial Public Class SetPosition
 
             ' Longitude comes first here. The latitude search takes the first "N" in the text, so
             ' no "N" may come before the latitude value.
-            st = txtPosition.Text.IndexOf("E") + keizyou
-            ed = txtPosition.Text.IndexOf("°", st) + renji
-            ToukeI1 = txtPosition.Text.Substring(st, ed - st - renji)
+            st = txtPosition.Text.IndexOf("E") + MarkLength
+            ed = txtPosition.Text.IndexOf("°", st) + UnitLength
+            ToukeI1 = txtPosition.Text.Substring(st, ed - st - UnitLength)
 
-            igo = txtPosition.Text.IndexOf("′", ed) + renji
-            ToukeI2 = txtPosition.Text.Substring(ed, igo - ed - renji)
+            igo = txtPosition.Text.IndexOf("′", ed) + UnitLength
+            ToukeI2 = txtPosition.Text.Substring(ed, igo - ed - UnitLength)
 
-            ToEnd = txtPosition.Text.IndexOf("″", igo) + renji
-            ToukeI3 = txtPosition.Text.Substring(igo, ToEnd - igo - renji)
+            ToEnd = txtPosition.Text.IndexOf("″", igo) + UnitLength
+            ToukeI3 = txtPosition.Text.Substring(igo, ToEnd - igo - UnitLength)
 
             f = ToukeI1 & "." & ToukeI2 & "." & ToukeI3
 
 
-            st = txtPosition.Text.IndexOf("N") + keizyou
-            ed = txtPosition.Text.IndexOf("°", st) + renji
-            HokuI1 = txtPosition.Text.Substring(st, ed - st - renji)
+            st = txtPosition.Text.IndexOf("N") + MarkLength
+            ed = txtPosition.Text.IndexOf("°", st) + UnitLength
+            HokuI1 = txtPosition.Text.Substring(st, ed - st - UnitLength)
 
-            igo = txtPosition.Text.IndexOf("′", ed) + renji
-            HokuI2 = txtPosition.Text.Substring(ed, igo - ed - renji)
+            igo = txtPosition.Text.IndexOf("′", ed) + UnitLength
+            HokuI2 = txtPosition.Text.Substring(ed, igo - ed - UnitLength)
 
-            ToEnd = txtPosition.Text.IndexOf("″", igo) + renji
-            HokuI3 = txtPosition.Text.Substring(igo, ToEnd - igo - renji)
+            ToEnd = txtPosition.Text.IndexOf("″", igo) + UnitLength
+            HokuI3 = txtPosition.Text.Substring(igo, ToEnd - igo - UnitLength)
 
             m = HokuI1 & "." & HokuI2 & "." & HokuI3
 
