@@ -173,8 +173,6 @@ Public Class LocalMailData
     ''' </remarks>
     ''' --------------------------------------------------------------------------------
     Public Sub Analyze(ByVal strSource As String)
-        Dim boolIsError As Boolean = False
-        Dim sbError As New StringBuilder
 
         ' A failure in any step below surfaces as ArgumentException carrying the inner exception's
         ' text. Fields set by earlier steps keep their new values.
@@ -368,9 +366,9 @@ Public Class LocalMailData
                 sbSource.Append("Content-Type: application/octet-stream;" & vbCrLf)
                 ' The tab starts a folded continuation of the Content-Type line. The file name
                 ' goes in as an encoded word, here and in filename below.
-                sbSource.Append("" & vbTab & "name=""" + makeEncodingMailString(MailAttachment.FileName) + """" + vbCrLf)
+                sbSource.Append(vbTab & "name=""" + makeEncodingMailString(MailAttachment.FileName) + """" + vbCrLf)
                 sbSource.Append("Content-Disposition: attachment;")
-                sbSource.Append("" & vbTab & "filename=""" + makeEncodingMailString(MailAttachment.FileName) + """" + vbCrLf)
+                sbSource.Append(vbTab & "filename=""" + makeEncodingMailString(MailAttachment.FileName) + """" + vbCrLf)
                 sbSource.Append("Content-Transfer-Encoding: base64")
                 sbSource.Append(vbCrLf + vbCrLf)
 

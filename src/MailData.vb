@@ -70,7 +70,6 @@ Public Class MailData
         Dim objAttach As New MailAttachment
         Dim objSr As System.IO.FileStream
         Dim objB() As Byte
-        Dim objAsciiEncoding As New System.Text.ASCIIEncoding
         Dim objBuff() As String
 
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then

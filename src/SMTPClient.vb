@@ -167,7 +167,7 @@ Public Class SMTPClient
 
                     ' A line holding only "." ends the DATA section. The next reply is the
                     ' server's verdict on the whole message.
-                    objSteramWriter.WriteLine(ToMail & vbCrLf & ("." & vbCrLf))
+                    objSteramWriter.WriteLine(ToMail & vbCrLf & "." & vbCrLf)
                     objSteramWriter.Flush()
                     strBuf = objSteramReader.ReadLine()
                     If Not CheckError(strBuf) Then

@@ -191,7 +191,7 @@ Public Class clsConfig
 		' The section is always written at the end of the file, after the kept lines.
 		PrintLine(fNum, "[" & cfg.Name & "]")
 		For i = 0 To cfg.Parameter.Length - 1
-			PrintLine(fNum, (cfg.Parameter(i).item & " = " & cfg.Parameter(i).value))
+			PrintLine(fNum, cfg.Parameter(i).item & " = " & cfg.Parameter(i).value)
 		Next
 		FileClose(fNum)
 	End Sub

@@ -101,7 +101,6 @@ Public Class clsMail
             If POP3 Is Nothing Then
                 Return Nothing
             End If
-            Dim sPath As String = WorkPath
             ' Indexes are zero-based; one at or past the count returns Nothing.
             If Index >= POP3.Count Then
                 Return Nothing

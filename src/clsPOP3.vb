@@ -610,11 +610,9 @@ Public Class clsPOP3
     End Function
 
     Private Function Analyze(ByVal bMail As strbMail) As straMail
-        Dim bfsts As Boolean = False
         Dim resMail As straMail
         Dim sMail As String
         Dim ho As String
-        Dim tmpMail As System.Text.StringBuilder = New System.Text.StringBuilder
         Dim seekpoint As Integer
         Dim ret As Integer
 
@@ -1137,7 +1135,6 @@ Public Class clsPOP3
         Dim headers() As String
         Dim partHeaders() As String
         Dim conv As System.Text.Encoding
-        Dim sb As New System.Text.StringBuilder
         Dim cvmk As Integer
 
         '全ヘッダーとその前の空行をスキップ
