@@ -70,19 +70,17 @@ Module Module2
         Dim i_E(3) As Integer
         Dim i As Integer
 
-        ' The local names are crossed: i_N holds Toukei and i_E holds Hokui. The assignments below
-        ' therefore put Hokui in N and Toukei in E.
-        astr_N = Toukei.Split(New Char() {"."c})
-        astr_E = Hokui.Split(New Char() {"."c})
+        astr_E = Toukei.Split(New Char() {"."c})
+        astr_N = Hokui.Split(New Char() {"."c})
 
         For i = 0 To 3
-            i_E(i) = CInt(astr_E(i))
             i_N(i) = CInt(astr_N(i))
+            i_E(i) = CInt(astr_E(i))
         Next
 
         Dim strZ As strZahyou
-        strZ.N = i_E
-        strZ.E = i_N
+        strZ.N = i_N
+        strZ.E = i_E
         strZ.toukei = Toukei
         strZ.hokui = Hokui
         Return strZ
@@ -134,8 +132,8 @@ Module Module2
     End Function
 
     ''' <summary>
-    ''' This parses "d.m.s.h" strings with the same rules as TextMap2Zahyou, but the first argument
-    ''' becomes N without crossing.
+    ''' This parses "d.m.s.h" strings with the same rules as TextMap2Zahyou, but here the first
+    ''' argument is the latitude and becomes N.
     ''' </summary>
     Public Function ConvWT(ByVal swgs84N As String, ByVal swgs84E As String) As strZahyou
         Dim astr_N() As String
