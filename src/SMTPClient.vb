@@ -123,13 +123,16 @@ Public Class SMTPClient
 
                     '送り先のアドレスを送信
                     If i = 1 Then
-                        objSteramWriter.WriteLine("RCPT TO: <" & objMailData.ToAddress & ">")
-                        objSteramWriter.Flush()
-                        strBuf = objSteramReader.ReadLine()
-                        If Not CheckError(strBuf) Then
-                            RaiseEvent ProgressStatusEvent(Me, strBuf)
-                            Return False
-                        End If
+                        Dim strTo As String
+                        For Each strTo In objMailData.ToAddress.Split(","c)
+                            objSteramWriter.WriteLine("RCPT TO: <" & Trim(strTo) & ">")
+                            objSteramWriter.Flush()
+                            strBuf = objSteramReader.ReadLine()
+                            If Not CheckError(strBuf) Then
+                                RaiseEvent ProgressStatusEvent(Me, strBuf)
+                                Return False
+                            End If
+                        Next
 
                         If Not objMailData.CCAddress Is Nothing Then
                             '送り先の追加アドレスリストを送信

@@ -15,7 +15,7 @@ Public Class MailTests
          .Answer("frmMain", Sub(f) CType(f, frmMain).mnuSend.PerformClick()) _
          .Answer("SetPosition", Sub(f)
                                     FillPosition(f, "北緯35度39分29.157秒 東経139度44分28.869秒")
-                                    Ctl(Of TextBox)(f, "ToAddress").Text = MailAddr
+                                    Ctl(Of TextBox)(f, "ToAddress").Text = MailAddr & ", mmaptest+two@localhost.localdomain"
                                     Ctl(Of TextBox)(f, "CCAddress").Text = "mmaptest+cc@localhost.localdomain, mmaptest+cc2@localhost.localdomain"
                                     Ctl(Of TextBox)(f, "BCCAddress").Text = "mmaptest+bcc@localhost.localdomain"
                                     Ctl(Of TextBox)(f, "Subject").Text = "現在地です"
@@ -24,7 +24,7 @@ Public Class MailTests
                                 End Sub) _
          .Answer("frmMain", Sub(f)
                                 Dim m As frmMain = CType(f, frmMain)
-                                WaitForMails(4)
+                                WaitForMails(5)
                                 ClickToolButton(m.ToolBar1, 0)
                                 Assert.Equal(2, m.ListView1.Items.Count)
                                 For Each item As ListViewItem In m.ListView1.Items
@@ -38,7 +38,7 @@ Public Class MailTests
                             End Sub)
         d.RunMain()
         Dim copies As List(Of String) = MailboxMessages()
-        Assert.Equal(4, copies.Count)
+        Assert.Equal(5, copies.Count)
         Dim zone As String = DateTimeOffset.Now.ToString("zzz").Replace(":", "")
         For Each copy As String In copies
             Dim headers As String = copy.Substring(0, copy.IndexOf(vbLf & vbLf))
